@@ -1,0 +1,256 @@
+Public Class BetterDateTimePicker
+
+    Public Event ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event CloseUp(ByVal sender As Object, ByVal e As System.EventArgs)
+
+    Public Enum DateFormatTypes
+        DMY = 0
+        MDY = 1
+        YMD = 2
+    End Enum
+
+#Region "Properties"
+    ''' <summary>
+    ''' Holds DBNull when empty; otherwise a string or Date, depending on which path set it.
+    ''' </summary>
+    Private strValue As Object = Convert.DBNull
+    Private innerDateFormat As Short
+    Private boptional As Boolean = False
+    Private bAllowNull As Boolean = True
+    Private ValidInput As Boolean = True
+
+    Public ReadOnly Property isValid() As Boolean
+        Get
+            isValid = ValidInput
+        End Get
+    End Property
+
+    Public Property AllowNull() As Boolean
+        Get
+            AllowNull = bAllowNull
+        End Get
+        Set(ByVal Value As Boolean)
+            bAllowNull = Value
+            ' IIf evaluates both branches, so today's date is always formatted even when the text
+            ' ends up empty.
+            txtDate.Text = IIf(bAllowNull, "", getDTPFormatedValue(CStr(Date.Today.Date)))
+            If bAllowNull Then
+                Me.Value = Convert.DBNull
+            End If
+        End Set
+    End Property
+
+    Public Property Checked() As Boolean
+        Set(ByVal Value As Boolean)
+            boptional = Value
+        End Set
+        Get
+            Checked = boptional
+        End Get
+    End Property
+
+    Public Property DateFormat() As DateFormatTypes
+        Set(ByVal Value As DateFormatTypes)
+
+            innerDateFormat = Value
+
+            Select Case Value
+                Case DateFormatTypes.DMY
+                    txtDate.Mask = "##s##s####"
+                    dtpDate.CustomFormat = "dd/MM/yyyy"
+
+                Case DateFormatTypes.MDY
+                    txtDate.Mask = "##s##s####"
+                    dtpDate.CustomFormat = "MM/dd/yyyy"
+
+                Case DateFormatTypes.YMD
+                    txtDate.Mask = "####s##s##"
+                    dtpDate.CustomFormat = "yyyy/MM/dd"
+
+            End Select
+
+        End Set
+        Get
+            DateFormat = innerDateFormat
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Returns 0 while the value is empty; otherwise reads the picker, not the stored value.
+    ''' </summary>
+    Public ReadOnly Property Day() As Short
+        Get
+            Day = IIf(IsDBNull(strValue), 0, dtpDate.Value.Day)
+        End Get
+    End Property
+
+    Public ReadOnly Property Month() As Short
+        Get
+            Month = IIf(IsDBNull(strValue), 0, dtpDate.Value.Month)
+        End Get
+    End Property
+
+    Public ReadOnly Property Year() As Short
+        Get
+            Year = IIf(IsDBNull(strValue), 0, dtpDate.Value.Year)
+        End Get
+    End Property
+
+    Public Property Value() As Object
+        Get
+            Value = Nothing
+
+            If Not IsDBNull(strValue) Then
+                Select Case innerDateFormat
+                    Case DateFormatTypes.DMY
+                        Value = Format(strValue, "")
+                    Case DateFormatTypes.MDY
+                        Value = Format(strValue, "MM/dd/yyyy")
+                    Case DateFormatTypes.YMD
+                        Value = Format(strValue, "yyyy/MM/dd")
+                End Select
+            Else
+                Value = Convert.DBNull
+            End If
+        End Get
+        Set(ByVal Value As Object)
+            ' Clearing works through the Catch: DBNull.ToString gives an empty string, CDate
+            ' throws on it, and the stored value falls back to DBNull while the text box keeps its
+            ' old text.
+            Try
+                strValue = Value.ToString
+                dtpDate.Value = CDate(strValue.ToString)
+                txtDate.Text = getDTPFormatedValue(strValue.ToString)
+            Catch mierr As Exception
+                strValue = Convert.DBNull
+            End Try
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Always year-first, whatever DateFormat is set to.
+    ''' </summary>
+    Public ReadOnly Property SQLValue() As Object
+        Get
+            If IsDBNull(strValue) Then
+                SQLValue = Convert.DBNull
+            Else
+                SQLValue = Format(strValue, "yyyy/MM/dd")
+            End If
+        End Get
+    End Property
+
+#End Region
+
+    Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        ' Leaves 22 pixels for the drop-down button, which starts where the text box ends.
+        txtDate.Width = Me.Width - 22
+        dtpDate.Left = txtDate.Width
+
+        If Me.Height > 25 Then Me.Height = 25
+    End Sub
+
+    ''' <summary>
+    ''' Pads day and month to two digits, e.g. "d/m/yyyy" (8 chars) becomes "dd/mm/yyyy" and
+    ''' "d/mm/yyyy" becomes "dd/mm/yyyy". Assumes "/" separators; longer input returns "".
+    ''' </summary>
+    Private Function getDTPFormatedValue(ByVal val As String) As String
+        getDTPFormatedValue = ""
+        If val.ToString.Length = 10 Then
+            getDTPFormatedValue = val.ToString
+        ElseIf val.ToString.Length < 9 Then
+            getDTPFormatedValue = val.ToString.Insert(0, "0").Insert(3, "0")
+        ElseIf val.ToString.Length < 10 Then
+            If val.ToString.Split("/"c)(0).Length = 1 Then
+                getDTPFormatedValue = val.ToString.Insert(0, "0")
+            ElseIf val.ToString.Split("/"c)(1).Length = 1 Then
+                getDTPFormatedValue = val.ToString.Insert(3, "0")
+            End If
+        End If
+
+    End Function
+
+    Private Sub BetterDateTimePicker_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' Repeats the mask setup because the DateFormat setter never runs if the default DMY is
+        ' kept.
+        Select Case innerDateFormat
+            Case DateFormatTypes.DMY
+                txtDate.Mask = "##s##s####"
+                dtpDate.CustomFormat = "dd/MM/yyyy"
+
+            Case DateFormatTypes.MDY
+                txtDate.Mask = "##s##s####"
+                dtpDate.CustomFormat = "MM/dd/yyyy"
+
+            Case DateFormatTypes.YMD
+                txtDate.Mask = "####s##s##"
+                dtpDate.CustomFormat = "yyyy/MM/dd"
+        End Select
+
+        ' CustomFormat only takes effect with the Custom format.
+        dtpDate.Format = DateTimePickerFormat.Custom
+        dtpDate.DropDownAlign = LeftRightAlignment.Right
+
+        If Not bAllowNull Then
+            dtpDate.Value = Date.Today.Date
+            txtDate.Text = getDTPFormatedValue(CStr(dtpDate.Value))
+        End If
+
+    End Sub
+
+    Private Sub txtDate_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDate.Leave
+        Try
+            ' The blank-mask text and a True Checked both skip parsing, so the stored value is
+            ' left as it was.
+            If txtDate.Text <> "  /  /" And Checked = False Then
+                dtpDate.Value = CDate(txtDate.Text)
+                strValue = dtpDate.Value
+            End If
+            txtDate.ForeColor = Color.Black
+        Catch mierr As Exception
+            txtDate.ForeColor = Color.Red
+            ValidInput = False
+        End Try
+    End Sub
+
+    Private Sub dtpDate_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.CloseUp
+        txtDate.Text = CStr(dtpDate.Value)
+        strValue = dtpDate.Value
+
+        RaiseEvent CloseUp(sender, e)
+
+    End Sub
+
+    Private Sub dtpDate_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.TextChanged
+        Try
+            txtDate.Text = getDTPFormatedValue(CStr(dtpDate.Value))
+            strValue = dtpDate.Value
+            txtDate.ForeColor = Color.Black
+            ValidInput = True
+
+        Catch mierr As Exception
+            MsgBox(mierr.Message, MsgBoxStyle.Exclamation, Me.Text)
+        End Try
+
+    End Sub
+
+    Private Sub dtpDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.ValueChanged
+        RaiseEvent ValueChanged(sender, e)
+    End Sub
+
+    Public Sub clear()
+        If bAllowNull Then
+            txtDate.Text = ""
+            Value = Convert.DBNull
+            ValidInput = True
+        Else
+            ' Without null support, clearing resets the value to today.
+            Value = Date.Today
+            ValidInput = True
+        End If
+        txtDate.ForeColor = Color.Black
+    End Sub
+
+    Private Sub txtDate_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDate.TextChanged
+    End Sub
+End Class
