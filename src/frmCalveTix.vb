@@ -2,7 +2,7 @@
 
 Imports System
 Imports System.Data
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.IO
 Imports System.Windows.Forms
 Imports System.Drawing

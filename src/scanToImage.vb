@@ -5,7 +5,7 @@ Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
 
 Public Class scanToImage
-    Private bmi As BITMAPINFOHEADER
+    Private bmi As winScan.BITMAPINFOHEADER
 
     Private bmprect As Rectangle
     Private dibhand As IntPtr
@@ -25,6 +25,59 @@ Public Class scanToImage
     End Function
 
 
+    Public Sub New(ByVal hbmp As IntPtr)
+        dibhand = hbmp
+    End Sub
+
+    ''' <summary>
+    ''' Builds an Image from a DIB handle of a scan (1, 8, 24 or 32 bits a pixel) and frees the
+    ''' handle. A positive biHeight stores the rows bottom-up; the Image is upright.
+    ''' </summary>
+    Public Function ImgToBitmap(ByVal hbmp As IntPtr) As Image
+        Dim formato As PixelFormat
+        Dim bmp As Bitmap
+        Dim dati As BitmapData
+        Dim intAltezza As Integer
+        Dim intStride As Integer
+        Dim riga() As Byte
+
+        bmpptr = GlobalLock(hbmp)
+        pixptr = GetPixelInfo(bmpptr)
+        intAltezza = Math.Abs(bmprect.Height)
+        intStride = (((bmi.biWidth * bmi.biBitCount) + 31) And Not 31) \ 8
+        Select Case bmi.biBitCount
+            Case 1
+                formato = PixelFormat.Format1bppIndexed
+            Case 8
+                formato = PixelFormat.Format8bppIndexed
+            Case 32
+                formato = PixelFormat.Format32bppRgb
+            Case Else
+                formato = PixelFormat.Format24bppRgb
+        End Select
+        bmp = New Bitmap(bmprect.Width, intAltezza, formato)
+
+        ' The colour table stands between the header and the pixels, 4 bytes (blue, green, red)
+        ' an entry.
+        If bmi.biBitCount <= 8 Then
+            Dim pal As ColorPalette = bmp.Palette
+            For i As Integer = 0 To pal.Entries.Length - 1
+                pal.Entries(i) = Color.FromArgb(255, Color.FromArgb(Marshal.ReadInt32(New IntPtr(bmpptr.ToInt64() + bmi.biSize + i * 4))))
+            Next
+            bmp.Palette = pal
+        End If
+
+        dati = bmp.LockBits(New Rectangle(0, 0, bmprect.Width, intAltezza), ImageLockMode.WriteOnly, formato)
+        ReDim riga(intStride - 1)
+        For i As Integer = 0 To intAltezza - 1
+            Marshal.Copy(New IntPtr(pixptr.ToInt64() + CLng(If(bmi.biHeight > 0, intAltezza - 1 - i, i)) * intStride), riga, 0, intStride)
+            Marshal.Copy(riga, 0, New IntPtr(dati.Scan0.ToInt64() + CLng(i) * dati.Stride), Math.Min(intStride, dati.Stride))
+        Next
+        bmp.UnlockBits(dati)
+        GlobalFree(hbmp)
+        Return bmp
+    End Function
+
     ' ----- Trace Support -----
     Declare Sub OutputDebugString Lib "kernel32.dll" (ByVal outstr As String)
 
@@ -35,7 +88,7 @@ Public Class scanToImage
     Protected Function GetPixelInfo(bmpptr As IntPtr) As IntPtr
         Dim numels As Integer
 
-        bmi = New BITMAPINFOHEADER()
+        bmi = New winScan.BITMAPINFOHEADER()
         Marshal.PtrToStructure(bmpptr, bmi)
 
         ' Figure Rectangle
@@ -60,7 +113,7 @@ Public Class scanToImage
         End If
 
         ' find pointer to Pixel data!
-        Return New IntPtr((numels * 4) + bmi.biSize + bmpptr.ToInt32())
+        Return New IntPtr((numels * 4) + bmi.biSize + bmpptr.ToInt64())
     End Function
 
     Sub fromImg2DB(strPathFileTif As String, strDb As String, strChiaveDoc As String)
@@ -100,7 +153,7 @@ Public Class scanToImage
 
 
         rowImm("iddocumento") = strChiaveDoc
-        rowImm("Imm") = bytImages
+        rowImm("Immagine") = bytImages
         dsDatiImm.Tables("Immagini").Rows.Add(rowImm)
 
         ' Only the added row is pending, so Update issues one INSERT.

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict Off
 
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.IO
 Imports System.Collections
 Imports System.Windows.Forms
