@@ -207,6 +207,7 @@ Public Class BetterDateTimePicker
                 strValue = dtpDate.Value
             End If
             txtDate.ForeColor = Color.Black
+            ValidInput = True
         Catch mierr As Exception
             txtDate.ForeColor = Color.Red
             ValidInput = False

@@ -6,6 +6,7 @@ Imports Mono.Data.Sqlite
 ''' </summary>
 Public Module Aiuto
     Private coda As New Queue(Of Object)
+    Private errore As Exception
     Private WithEvents risponditore As Timer
     ''' <summary>
     ''' The texts of the message boxes answered so far, in order.
@@ -66,6 +67,11 @@ Public Module Aiuto
         End If
         azione()
         Application.DoEvents()
+        If errore IsNot Nothing Then
+            Dim ex As Exception = errore
+            errore = Nothing
+            Throw ex
+        End If
         Assert.True(coda.Count = 0, coda.Count & " dialoghi attesi non sono comparsi")
     End Sub
 
@@ -79,7 +85,19 @@ Public Module Aiuto
         dialogo.BeginInvoke(New Action(Of Form, Object)(AddressOf rispondi), dialogo, risposta)
     End Sub
 
+    ''' <summary>
+    ''' A failure inside an answer closes the dialog and is thrown again by Esegui.
+    ''' </summary>
     Private Sub rispondi(ByVal dialogo As Form, ByVal risposta As Object)
+        Try
+            rispondiA(dialogo, risposta)
+        Catch ex As Exception
+            If errore Is Nothing Then errore = If(TypeOf ex Is TargetInvocationException, ex.InnerException, ex)
+            If Not dialogo.IsDisposed Then dialogo.Close()
+        End Try
+    End Sub
+
+    Private Sub rispondiA(ByVal dialogo As Form, ByVal risposta As Object)
         If TypeOf risposta Is DialogResult Then
             dialogo.DialogResult = CType(risposta, DialogResult)
         ElseIf TypeOf risposta Is String Then

@@ -11,6 +11,10 @@ Imports System.Text
 Public Module Programma
     Private bolFiglio As Boolean
 
+    <System.Runtime.InteropServices.DllImport("libc")>
+    Private Sub _exit(ByVal intCodice As Integer)
+    End Sub
+
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
         bolFiglio = True
@@ -23,6 +27,10 @@ Public Module Programma
             Return 1
         End Try
         Console.WriteLine("FINE")
+        Console.Out.Flush()
+        ' Ends at once: at Mono's shutdown the finalizer of a closed dialog may lay out its owner
+        ' after the owner's fonts are gone, and fail the process.
+        _exit(0)
         Return 0
     End Function
 
@@ -49,7 +57,7 @@ Public Module Programma
             AddHandler p.ErrorDataReceived, scrivi
             p.BeginOutputReadLine()
             p.BeginErrorReadLine()
-            If Not p.WaitForExit(180000) Then p.Kill()
+            If Not p.WaitForExit(60000) Then p.Kill()
             p.WaitForExit()
             Assert.True(p.ExitCode = 0 AndAlso uscita.ToString.Contains(strAtteso), uscita.ToString)
         End Using
