@@ -172,3 +172,60 @@ Public Module Aiuto
         Return CType(Principale.griglia.DataSource, DataSet).Tables("Tabella")
     End Function
 End Module
+
+''' <summary>
+''' PDF files for the document window's tests, made and read with Ghostscript.
+''' </summary>
+Public Module Pdf
+    ''' <summary>
+    ''' A PDF in the program's folder with one page for each text given, that text on it.
+    ''' </summary>
+    Public Function CreaPdf(ByVal strNome As String, ParamArray strPagine() As String) As String
+        Dim strFile As String = Cartella & "/" & strNome & ".pdf"
+        Dim sbPs As New System.Text.StringBuilder
+        For Each strPagina As String In strPagine
+            sbPs.Append("/Helvetica findfont 60 scalefont setfont 100 400 moveto (" & strPagina & ") show showpage ")
+        Next
+        Gs("-sDEVICE=pdfwrite -sOutputFile=""" & strFile & """ -c """ & sbPs.ToString & """")
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' The texts of the pages of a PDF file, in page order.
+    ''' </summary>
+    Public Function Pagine(ByVal strFile As String) As String()
+        Return Gs("-sDEVICE=txtwrite -sOutputFile=- """ & strFile & """").Split({" "c, ControlChars.Lf, ControlChars.Cr}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    ''' <summary>
+    ''' The texts of the pages of the PDF stored for a document in DB\strDB.dod; none without one.
+    ''' </summary>
+    Public Function PagineMemorizzate(ByVal strDB As String, ByVal lngDocumento As Long) As String()
+        Dim righe As DataTable = Sql(strDB, "SELECT Immagine FROM Immagini WHERE IDDocumento = " & lngDocumento)
+        If righe.Rows.Count = 0 Then Return {}
+        Assert.Equal(1, righe.Rows.Count)
+        File.WriteAllBytes(Cartella & "/memorizzato.pdf", CType(righe.Rows(0)(0), Byte()))
+        Return Pagine(Cartella & "/memorizzato.pdf")
+    End Function
+
+    Private Function Gs(ByVal strArgomenti As String) As String
+        Dim psi As New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -dSAFER " & strArgomenti)
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Using p As Process = Process.Start(psi)
+            Dim strUscita As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return strUscita
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Opens the document window of the grid's row with the row's button, as the user does.
+    ''' </summary>
+    Public Function ApriDocumento(ByVal intRiga As Integer) As zalmeVik.winScan
+        Principale.griglia.Rows(intRiga).Selected = True
+        GetType(zalmeVik.frmCalveTix).GetMethod("griglia_CellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Principale, {Principale.griglia, New DataGridViewCellEventArgs(9, intRiga)})
+        Application.DoEvents()
+        Return Principale.xWinForm
+    End Function
+End Module
