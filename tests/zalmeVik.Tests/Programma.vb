@@ -45,6 +45,8 @@ Public Module Programma
         Dim psi As New ProcessStartInfo("mono", """" & New Uri(GetType(Programma).Assembly.CodeBase).LocalPath & """ " & metodo.DeclaringType.FullName & "|" & metodo.Name)
         Dim uscita As New StringBuilder
         psi.UseShellExecute = False
+        ' As the README's start command: GDI+ with the multi-frame TIFF stand-in.
+        psi.EnvironmentVariables("MONO_CONFIG") = Path.Combine(Path.GetDirectoryName(psi.Arguments.Split(""""c)(1)), "mono.config")
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
         Using p As Process = Process.Start(psi)
