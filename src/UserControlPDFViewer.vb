@@ -12,7 +12,7 @@ Public Class UserControlPDFViewer
     Private intNumberOfPages As Integer = 0
     Private intCurrentZoom As Integer = 0
     Private pannelloPagina As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True, .BackColor = Color.Gray}
-    Private immaginePagina As New PictureBox With {.SizeMode = PictureBoxSizeMode.Zoom, .BackColor = Color.White}
+    Private immaginePagina As New PictureBox With {.SizeMode = PictureBoxSizeMode.Zoom, .BackColor = Color.White, .Visible = False}
     Private pannelloComandi As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 30}
     Private WithEvents btnPrima As New Button With {.Text = "|<", .Width = 35}
     Private WithEvents btnPrecedente As New Button With {.Text = "<", .Width = 35}
@@ -111,6 +111,7 @@ Public Class UserControlPDFViewer
         strPdfFileName = ""
         If immaginePagina.Image IsNot Nothing Then immaginePagina.Image.Dispose()
         immaginePagina.Image = Nothing
+        immaginePagina.Visible = False
         lblPagina.Text = ""
     End Sub
 
@@ -121,6 +122,7 @@ Public Class UserControlPDFViewer
         If IO.File.Exists(strPagina) Then
             immaginePagina.Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(strPagina)))
         End If
+        immaginePagina.Visible = immaginePagina.Image IsNot Nothing
         lblPagina.Text = "Pagina " & intCurrentPage & " di " & intNumberOfPages
         adattaPagina()
     End Sub

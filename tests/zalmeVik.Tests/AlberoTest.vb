@@ -179,4 +179,19 @@ Public Class AlberoTest
                                        End Sub)
         Throw New Exception("il programma non è terminato")
     End Sub
+
+    <Fact>
+    Public Sub LEdizioneDemoSiChiudeAlQuartoDocumentoDellaCartella()
+        If Not InProcesso("DEMO") Then Exit Sub
+        Avvia("Casa")
+        Dim nodoBollette As TreeNode = NuovaCartella("Casa", "Bollette")
+        For Each strOggetto As String In {"Luce", "Gas", "Acqua"}
+            NuovoDocumento(nodoBollette, strOggetto)
+        Next
+        Premi(Principale, "btnAggDoc", Sub(f As zalmeVik.frmDemo)
+                                            Console.WriteLine("DEMO")
+                                            f.DialogResult = DialogResult.OK
+                                        End Sub)
+        Throw New Exception("il programma non è terminato")
+    End Sub
 End Class
