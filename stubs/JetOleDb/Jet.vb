@@ -69,17 +69,24 @@ Friend Module Jet
         If Not File.Exists(strFile) Then
             Throw New FileNotFoundException("Impossibile trovare il file '" & strFile & "'.", strFile)
         End If
-        Using cmd As SqliteCommand = comando(conn, "ATTACH DATABASE ? AS dbin", {strFile})
-            cmd.ExecuteNonQuery()
-        End Using
+        ' The connection's own file is written as it is: SQLite cannot read a file and write it
+        ' through a second attachment in one statement.
+        Dim bolStesso As Boolean = Path.GetFullPath(strFile) = Path.GetFullPath(percorso(conn.ConnectionString))
+        If Not bolStesso Then
+            Using cmd As SqliteCommand = comando(conn, "ATTACH DATABASE ? AS dbin", {strFile})
+                cmd.ExecuteNonQuery()
+            End Using
+        End If
         Try
-            Using cmd As SqliteCommand = comando(conn, "INSERT INTO dbin." & m.Groups(1).Value & " " & m.Groups(2).Value & " " & m.Groups(4).Value, valori)
+            Using cmd As SqliteCommand = comando(conn, "INSERT INTO " & If(bolStesso, "", "dbin.") & m.Groups(1).Value & " " & m.Groups(2).Value & " " & m.Groups(4).Value, valori)
                 Return cmd.ExecuteNonQuery()
             End Using
         Finally
-            Using cmd As SqliteCommand = comando(conn, "DETACH DATABASE dbin", Nothing)
-                cmd.ExecuteNonQuery()
-            End Using
+            If Not bolStesso Then
+                Using cmd As SqliteCommand = comando(conn, "DETACH DATABASE dbin", Nothing)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End If
         End Try
     End Function
 

@@ -170,6 +170,24 @@ Public Class AlberoTest
     End Sub
 
     <Fact>
+    Public Sub TrascinaUnDocumentoInUnAltraCartellaDelloStessoDatabase()
+        If Not InProcesso() Then Exit Sub
+        Avvia("Casa")
+        Dim nodoBollette As TreeNode = NuovaCartella("Casa", "Bollette")
+        Dim nodoTasse As TreeNode = NuovaCartella("Casa", "Tasse")
+        NuovoDocumento(nodoBollette, "Luce")
+        Principale.albero.SelectedNode = nodoBollette
+        Principale.albero.ExpandAll()
+        Application.DoEvents()
+        Dim punto As Point = Principale.albero.PointToScreen(New Point(nodoTasse.Bounds.X + 5, nodoTasse.Bounds.Y + 5))
+        Dim dati As New DataObject(GetType(DataRowView).FullName, Griglia.DefaultView(0))
+        Dim trascina As MethodInfo = GetType(zalmeVik.frmCalveTix).GetMethod("albero_DragDrop", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Esegui(Sub() trascina.Invoke(Principale, {Principale.albero, New DragEventArgs(dati, 0, punto.X, punto.Y, DragDropEffects.Link, DragDropEffects.Link)}), DialogResult.Yes)
+        Assert.Equal(0, Griglia.Rows.Count)
+        Assert.Equal({"2|2|Luce"}, Sql("Casa", "SELECT IDRec, IDCartella, Oggetto FROM Documenti").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)))
+    End Sub
+
+    <Fact>
     Public Sub LEdizioneDemoSiChiudeAlTerzoDatabase()
         If Not InProcesso("DEMO") Then Exit Sub
         Avvia("Casa", "Ufficio")
