@@ -166,6 +166,19 @@ Public Module Aiuto
     End Sub
 
     ''' <summary>
+    ''' Drops the grid's row on the folder node, as the right button's drag does, and answers Yes
+    ''' to the question.
+    ''' </summary>
+    Public Sub Trascina(ByVal intRiga As Integer, ByVal nodoDestinazione As TreeNode)
+        Principale.albero.ExpandAll()
+        Application.DoEvents()
+        Dim punto As Point = Principale.albero.PointToScreen(New Point(nodoDestinazione.Bounds.X + 5, nodoDestinazione.Bounds.Y + 5))
+        Dim dati As New DataObject(GetType(DataRowView).FullName, Griglia.DefaultView(intRiga))
+        Dim trascina As MethodInfo = GetType(zalmeVik.frmCalveTix).GetMethod("albero_DragDrop", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Esegui(Sub() trascina.Invoke(Principale, {Principale.albero, New DragEventArgs(dati, 0, punto.X, punto.Y, DragDropEffects.Link, DragDropEffects.Link)}), DialogResult.Yes)
+    End Sub
+
+    ''' <summary>
     ''' The rows that the main grid shows.
     ''' </summary>
     Public Function Griglia() As DataTable

@@ -154,12 +154,7 @@ Public Class AlberoTest
         File.WriteAllBytes(Cartella & "/bolletta.pdf", {7, 8, 9})
         Call New zalmeVik.scanToImage(IntPtr.Zero).fromImg2DB(Cartella & "/bolletta.pdf", "Casa", "2")
         Principale.albero.SelectedNode = nodoBollette
-        Principale.albero.ExpandAll()
-        Application.DoEvents()
-        Dim punto As Point = Principale.albero.PointToScreen(New Point(nodoArchivio.Bounds.X + 5, nodoArchivio.Bounds.Y + 5))
-        Dim dati As New DataObject(GetType(DataRowView).FullName, Griglia.DefaultView(1))
-        Dim trascina As MethodInfo = GetType(zalmeVik.frmCalveTix).GetMethod("albero_DragDrop", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Esegui(Sub() trascina.Invoke(Principale, {Principale.albero, New DragEventArgs(dati, 0, punto.X, punto.Y, DragDropEffects.Link, DragDropEffects.Link)}), DialogResult.Yes)
+        Trascina(1, nodoArchivio)
         Assert.Equal("Confermi lo spostamento in Ufficio ==> Archivio ?", Messaggi.Last)
         Assert.Equal({"Luce"}, Griglia.Rows.Cast(Of DataRow).Select(Function(r) r("Oggetto")))
         Assert.Equal({"Luce"}, Sql("Casa", "SELECT Oggetto FROM Documenti").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
@@ -177,12 +172,7 @@ Public Class AlberoTest
         Dim nodoTasse As TreeNode = NuovaCartella("Casa", "Tasse")
         NuovoDocumento(nodoBollette, "Luce")
         Principale.albero.SelectedNode = nodoBollette
-        Principale.albero.ExpandAll()
-        Application.DoEvents()
-        Dim punto As Point = Principale.albero.PointToScreen(New Point(nodoTasse.Bounds.X + 5, nodoTasse.Bounds.Y + 5))
-        Dim dati As New DataObject(GetType(DataRowView).FullName, Griglia.DefaultView(0))
-        Dim trascina As MethodInfo = GetType(zalmeVik.frmCalveTix).GetMethod("albero_DragDrop", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Esegui(Sub() trascina.Invoke(Principale, {Principale.albero, New DragEventArgs(dati, 0, punto.X, punto.Y, DragDropEffects.Link, DragDropEffects.Link)}), DialogResult.Yes)
+        Trascina(0, nodoTasse)
         Assert.Equal(0, Griglia.Rows.Count)
         Assert.Equal({"2|2|Luce"}, Sql("Casa", "SELECT IDRec, IDCartella, Oggetto FROM Documenti").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)))
     End Sub
