@@ -455,6 +455,7 @@ Public Class frmCalveTix
         Me.albero.Refresh()
         Me.albero.Nodes.Add(0, "calveTix Evo")
         Me.albero.Nodes(0).Name = intContaNomi
+        Me.albero.Nodes(0).Tag = "R"
         intContaNomi = intContaNomi + 1
         frmLoadCalveTix.ShowDialog()
         Me.Cursor = Cursors.Default
@@ -756,6 +757,7 @@ Public Class frmCalveTix
             Me.albero.Nodes.Clear()
             Me.albero.Refresh()
             Me.albero.Nodes.Add("0", "calveTix Evo")
+            Me.albero.Nodes(0).Tag = "R"
             frmLDD.ShowDialog()
             MsgBox("Operazione di riparazione eseguita con successo!", MsgBoxStyle.Information, Application.ProductName)
             Me.Cursor = Cursors.Default

@@ -87,6 +87,21 @@ Public Class AlberoTest
     End Sub
 
     <Fact>
+    Public Sub DopoRinfrescoERiparazioneLaRadiceChiedeDiScegliereUnDatabase()
+        If Not InProcesso() Then Exit Sub
+        Avvia("Casa")
+        Premi(Principale, "btnRefresh")
+        Principale.albero.SelectedNode = Principale.albero.Nodes(0)
+        Premi(Principale, "btnAggCartella", DialogResult.OK)
+        Premi(Principale, "btnRipara", DialogResult.Yes, DialogResult.OK)
+        Principale.albero.SelectedNode = Principale.albero.Nodes(0)
+        Premi(Principale, "btnAggCartella", DialogResult.OK)
+        Assert.Equal("selezionare un Database per aggiungere una Cartella!", Messaggi(0))
+        Assert.Equal(Messaggi(0), Messaggi.Last)
+        Assert.Equal("Bollette", NuovaCartella("Casa", "Bollette").Text)
+    End Sub
+
+    <Fact>
     Public Sub LaRicercaSelezionaOgniNodoCheCombaciaPoiRicominciaDallInizio()
         If Not InProcesso() Then Exit Sub
         Avvia("Casa", "Ufficio")
