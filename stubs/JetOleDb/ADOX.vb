@@ -40,7 +40,8 @@ Namespace ADOX
 
         ''' <summary>
         ''' CREATE TABLE from the appended columns: AutoIncrement makes the integer key, a column
-        ''' is NOT NULL unless its Nullable property is True, and a text column keeps its length.
+        ''' is NOT NULL unless its Nullable property is True, and a text column keeps its length and,
+        ''' as with Jet, refuses a zero-length string unless "Jet OLEDB:Allow Zero Length" is True.
         ''' </summary>
         Public Sub Append(ByVal tabella As Table)
             Dim colonne As New List(Of String)
@@ -56,6 +57,7 @@ Namespace ADOX
                         Case DataTypeEnum.adLongVarBinary : strDef &= " BLOB"
                     End Select
                     If Not c.proprieta("Nullable") = True Then strDef &= " NOT NULL"
+                    If c.Type = DataTypeEnum.adVarWChar AndAlso Not c.proprieta("Jet OLEDB:Allow Zero Length") = True Then strDef &= " CHECK (" & c.Name & " <> '')"
                 End If
                 colonne.Add(strDef)
             Next
