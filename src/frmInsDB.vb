@@ -132,8 +132,8 @@ Public Class frmInsDB
 
         ' Every early exit below resets the cursor to Default before leaving.
         Me.Cursor = Cursors.WaitCursor
-        For Each c In frmCalveTix.albero.Nodes
-            If c.Name.ToUpper = txtNomeDB.Text.ToUpper Then
+        For Each c In frmCalveTix.albero.Nodes(0).Nodes
+            If c.Text.ToUpper = txtNomeDB.Text.ToUpper Then
                 MessageBox.Show("Database già presente in calveTix!", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 txtNomeDB.Focus()
                 Me.Cursor = Cursors.Default

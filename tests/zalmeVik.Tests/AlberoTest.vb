@@ -14,15 +14,20 @@ Public Class AlberoTest
                                            f.txtNomeDB.Text = "Casa"
                                            Premi(f, "btnCrea")
                                        End Sub)
+        File.Copy(Cartella & "/DB/Casa.dod", Cartella & "/DB/Ufficio.dod")
         Premi(Principale, "btnAggDB", Sub(f As zalmeVik.frmInsDB)
-                                           f.txtNomeDB.Text = "Casa"
+                                           f.txtNomeDB.Text = "casa"
                                            Premi(f, "btnCrea", DialogResult.OK)
-                                           Premi(f, "btnAnnulla")
+                                           f.txtNomeDB.Text = "Ufficio"
+                                           Premi(f, "btnCrea", DialogResult.OK)
+                                           f.txtNomeDB.Text = "0"
+                                           Premi(f, "btnCrea")
                                        End Sub)
         Assert.Equal({"Specificare un nome valido per il Database!", "Carattere nome valido nel nome del Database (*)!",
-                      "Esiste già un Database in calveTix con il nome specificato!"}, Messaggi)
+                      "Database già presente in calveTix!", "Esiste già un Database in calveTix con il nome specificato!"}, Messaggi)
         Assert.Equal("D", Nodo("Casa").Tag)
-        Assert.Single(Principale.albero.Nodes(0).Nodes)
+        Assert.Equal({"Casa", "0"}, Principale.albero.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Assert.Equal({"0.dod", "Casa.dod", "Ufficio.dod"}, Directory.GetFiles(Cartella & "/DB").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
         Assert.Equal({"Cartelle", "Documenti", "Immagini"}, Sql("Casa", "SELECT name FROM sqlite_master WHERE type = 'table' AND name <> 'sqlite_sequence' ORDER BY name").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
     End Sub
 
