@@ -1357,15 +1357,15 @@ Public Class winScan
 
 
     ''' <summary>
-    ''' File.Copy without the overwrite flag throws IOException if the chosen file already exists.
+    ''' The file chosen, its overwrite confirmed in the dialog, receives the document's PDF; a
+    ''' cancelled dialog writes nothing.
     ''' </summary>
     Private Sub btnPdf_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPdf.Click
         If System.IO.File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
             finestraDialogoSave.Title = "Esporta il File PDF"
             finestraDialogoSave.Filter = "Documento PDF (*.pdf)|*.pdf"
-            finestraDialogoSave.ShowDialog()
-            If Not finestraDialogoSave.FileName = "" Then
-                Call File.Copy(Application.StartupPath & "\TEMPIMG.PDF", finestraDialogoSave.FileName)
+            If finestraDialogoSave.ShowDialog() = DialogResult.OK Then
+                Call File.Copy(Application.StartupPath & "\TEMPIMG.PDF", finestraDialogoSave.FileName, True)
             End If
         Else
             MsgBox("Niente da esportare!", MsgBoxStyle.Information, Application.ProductName)

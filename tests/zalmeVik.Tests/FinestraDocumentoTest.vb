@@ -77,5 +77,11 @@ Public Class FinestraDocumentoTest
         If File.Exists(Cartella & "/esportato.pdf") Then File.Delete(Cartella & "/esportato.pdf")
         Premi(finestra, "btnPdf", Cartella & "/esportato.pdf")
         Assert.Equal({"A1", "A2"}, Pagine(Cartella & "/esportato.pdf"))
+        File.WriteAllBytes(Cartella & "/esportato.pdf", {1, 2, 3})
+        Premi(finestra, "btnPdf", Cartella & "/esportato.pdf", DialogResult.Yes)
+        Assert.Equal(CType(Sql("Casa", "SELECT Immagine FROM Immagini").Rows(0)(0), Byte()), File.ReadAllBytes(Cartella & "/esportato.pdf"))
+        File.Delete(Cartella & "/esportato.pdf")
+        Premi(finestra, "btnPdf", DialogResult.Cancel)
+        Assert.False(File.Exists(Cartella & "/esportato.pdf"))
     End Sub
 End Class
