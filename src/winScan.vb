@@ -503,9 +503,9 @@ Public Class winScan
             Case TwainCommand.CloseRequest
                 EndingScan()
                 tw.CloseSrc()
-                If File.Exists(Application.StartupPath & "\TEMPIMG_ADD.TIF") Then
-                    File.Move(Application.StartupPath & "\TEMPIMG_ADD.TIF", Application.StartupPath & "\TEMPIMG.TIF")
-                    File.Delete(Application.StartupPath & "\TEMPIMG_ADD.TIF")
+                If Not optNuovo.Checked And File.Exists(Application.StartupPath & "\TEMPIMG_ADD.PDF") Then
+                    File.Move(Application.StartupPath & "\TEMPIMG_ADD.PDF", Application.StartupPath & "\TEMPIMG.PDF")
+                    Call caricaPdf(Application.StartupPath & "\TEMPIMG.PDF")
                 End If
 
                 System.Windows.Forms.Cursor.Current = Cursors.Default

@@ -115,4 +115,25 @@ Public Class ScannerTest
         Assert.Equal(3, NumeroPagine("Casa", 1))
         Assert.Equal(3, finestra.pdfViewer.NumberOfPages)
     End Sub
+
+    <Fact>
+    Public Sub UnaScansioneAnnullataRimetteIlDocumentoEQuellaDopoSiAccoda()
+        If Not InProcesso() Then Exit Sub
+        Avvia("Casa")
+        NuovoDocumento(NuovaCartella("Casa", "Bollette"), "Luce")
+        Principale.albero.SelectedNode = Nodo("Casa", "Bollette")
+        Dim finestra As zalmeVik.winScan = ApriDocumento(0)
+        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))
+        Scansiona(finestra, finestra.optAccoda)
+        Assert.NotEqual("", finestra.pdfViewer.PdfFileName)
+        Assert.Equal({"A1", "A2"}, Pagine(Cartella & "/TEMPIMG.PDF"))
+        Scansiona(finestra, finestra.optAccoda, Bmp(1, 100, 140, Function(x, y) Color.Black))
+        Assert.Equal(3, NumeroPagine("Casa", 1))
+        Assert.Equal(3, finestra.pdfViewer.NumberOfPages)
+        Directory.Delete(Cartella & "/scanner", True)
+        finestra.optNuovo.Checked = True
+        Premi(finestra, "btnAcqusisci", DialogResult.Yes)
+        Assert.True(finestra.Enabled)
+        Assert.Equal("", finestra.pdfViewer.PdfFileName)
+    End Sub
 End Class
