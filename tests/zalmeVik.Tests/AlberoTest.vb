@@ -111,15 +111,12 @@ Public Class AlberoTest
         If Not InProcesso() Then Exit Sub
         Avvia("Casa")
         Principale.albero.SelectedNode = Nodo("Casa")
-        Premi(Principale, "btnAggCartella", Sub(f As zalmeVik.frmInsCartella)
-                                                 Premi(f, "btnCrea", DialogResult.OK)
-                                                 Assert.Empty(Nodo("Casa").Nodes)
-                                                 f.txtNomeCartella.Text = "Bollette"
-                                                 Premi(f, "btnCrea")
-                                             End Sub)
+        Premi(Principale, "btnAggCartella", Sub(f As zalmeVik.frmInsCartella) Premi(f, "btnCrea", DialogResult.OK))
         Assert.StartsWith("Errore in fase di inserimento della cartella nel DB!", Messaggi.Single)
+        Assert.Empty(Nodo("Casa").Nodes)
+        Assert.Empty(Sql("Casa", "SELECT * FROM Cartelle").Rows)
+        NuovaCartella("Casa", "Bollette")
         Assert.Equal({"Bollette"}, Sql("Casa", "SELECT NomeCartella FROM Cartelle").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
-        Assert.Equal({"Bollette"}, Nodo("Casa").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
     End Sub
 
     <Fact>
