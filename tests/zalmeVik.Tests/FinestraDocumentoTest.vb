@@ -78,7 +78,7 @@ Public Class FinestraDocumentoTest
         Premi(finestra, "btnPdf", Cartella & "/esportato.pdf")
         Assert.Equal({"A1", "A2"}, Pagine(Cartella & "/esportato.pdf"))
         File.WriteAllBytes(Cartella & "/esportato.pdf", {1, 2, 3})
-        Premi(finestra, "btnPdf", Cartella & "/esportato.pdf", DialogResult.Yes)
+        Premi(finestra, "btnPdf", Cartella & "/esportato.pdf", DialogResult.OK)
         Assert.Equal(CType(Sql("Casa", "SELECT Immagine FROM Immagini").Rows(0)(0), Byte()), File.ReadAllBytes(Cartella & "/esportato.pdf"))
         File.Delete(Cartella & "/esportato.pdf")
         Premi(finestra, "btnPdf", DialogResult.Cancel)
