@@ -233,6 +233,17 @@ Public Module Pdf
     End Function
 
     ''' <summary>
+    ''' A new database Casa with the folder Bollette and its document Luce, whose window is opened.
+    ''' </summary>
+    Public Function ApriNuovoDocumento() As zalmeVik.winScan
+        Avvia("Casa")
+        Dim nodoBollette As TreeNode = NuovaCartella("Casa", "Bollette")
+        NuovoDocumento(nodoBollette, "Luce")
+        Principale.albero.SelectedNode = nodoBollette
+        Return ApriDocumento(0)
+    End Function
+
+    ''' <summary>
     ''' Opens the document window of the grid's row with the row's button, as the user does.
     ''' </summary>
     Public Function ApriDocumento(ByVal intRiga As Integer) As zalmeVik.winScan

@@ -2,18 +2,10 @@
 ''' The document window with PDF files: viewer, add pages, delete a page, export (issue 6).
 ''' </summary>
 Public Class FinestraDocumentoTest
-    Private Function Prepara() As zalmeVik.winScan
-        Avvia("Casa")
-        Dim nodoBollette As TreeNode = NuovaCartella("Casa", "Bollette")
-        NuovoDocumento(nodoBollette, "Luce")
-        Principale.albero.SelectedNode = nodoBollette
-        Return ApriDocumento(0)
-    End Function
-
     <Fact>
     Public Sub UnNuovoPdfDaFileEMemorizzatoEMostratoAncheRiaprendo()
         If Not InProcesso() Then Exit Sub
-        Dim finestra As zalmeVik.winScan = Prepara()
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Assert.True(finestra.Visible)
         Assert.False(Principale.Visible)
         Assert.True(finestra.pdfViewer.PdfFileName = "")
@@ -34,7 +26,7 @@ Public Class FinestraDocumentoTest
     <Fact>
     Public Sub AccodaMetteLePagineInFondoInserisciPrimaDellaPaginaMostrata()
         If Not InProcesso() Then Exit Sub
-        Dim finestra As zalmeVik.winScan = Prepara()
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
         finestra.optAccoda.Checked = True
         Premi(finestra, "btnAcqusisci", CreaPdf("b", "B1", "B2"))
@@ -52,7 +44,7 @@ Public Class FinestraDocumentoTest
     <Fact>
     Public Sub EliminaLaPaginaMostrataEConLUltimaLImmagine()
         If Not InProcesso() Then Exit Sub
-        Dim finestra As zalmeVik.winScan = Prepara()
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnEliminaPagina", DialogResult.OK)
         Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
         Premi(finestra.pdfViewer, "btnUltima")
@@ -70,7 +62,7 @@ Public Class FinestraDocumentoTest
     <Fact>
     Public Sub EsportaIlPdfNelFileScelto()
         If Not InProcesso() Then Exit Sub
-        Dim finestra As zalmeVik.winScan = Prepara()
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnPdf", DialogResult.OK)
         Assert.Equal({"Niente da esportare!"}, Messaggi)
         Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))

@@ -11,11 +11,7 @@ Public Class MailTest
         Directory.CreateDirectory(Cartella & "/uscita")
         Environment.SetEnvironmentVariable("MAPI_ADDRESSBOOK", Cartella & "/rubrica.txt")
         Environment.SetEnvironmentVariable("MAPI_OUTBOX", Cartella & "/uscita")
-        Avvia("Casa")
-        Dim nodoBollette As TreeNode = NuovaCartella("Casa", "Bollette")
-        NuovoDocumento(nodoBollette, "Luce")
-        Principale.albero.SelectedNode = nodoBollette
-        Dim finestra As zalmeVik.winScan = ApriDocumento(0)
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))
         Return finestra
     End Function

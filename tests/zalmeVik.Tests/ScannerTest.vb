@@ -102,11 +102,7 @@ Public Class ScannerTest
     <Fact>
     Public Sub LePagineScansionateDiventanoIlDocumentoOSiAccodano()
         If Not InProcesso() Then Exit Sub
-        Avvia("Casa")
-        Dim nodoBollette As TreeNode = NuovaCartella("Casa", "Bollette")
-        NuovoDocumento(nodoBollette, "Luce")
-        Principale.albero.SelectedNode = nodoBollette
-        Dim finestra As zalmeVik.winScan = ApriDocumento(0)
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Dim grigio As Func(Of Integer, Integer, Color) = Function(x, y) If((x + y) Mod 20 < 10, Color.Black, Color.White)
         Scansiona(finestra, finestra.optNuovo, Bmp(24, 200, 280, grigio), Bmp(1, 200, 280, grigio))
         Assert.Equal(2, NumeroPagine("Casa", 1))
@@ -119,10 +115,7 @@ Public Class ScannerTest
     <Fact>
     Public Sub UnaScansioneAnnullataRimetteIlDocumentoEQuellaDopoSiAccoda()
         If Not InProcesso() Then Exit Sub
-        Avvia("Casa")
-        NuovoDocumento(NuovaCartella("Casa", "Bollette"), "Luce")
-        Principale.albero.SelectedNode = Nodo("Casa", "Bollette")
-        Dim finestra As zalmeVik.winScan = ApriDocumento(0)
+        Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))
         Scansiona(finestra, finestra.optAccoda)
         Assert.NotEqual("", finestra.pdfViewer.PdfFileName)
