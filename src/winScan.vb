@@ -325,7 +325,7 @@ Public Class winScan
         Dim extension As String = Path.GetExtension(filename)
 
         ' bail if no extension was returned
-        If IsNothing(extension) Then
+        If String.IsNullOrEmpty(extension) Then
             Return False
         End If
 
@@ -567,17 +567,20 @@ Public Class winScan
                         Dim frame As Image = CType(img, Bitmap)
                         ep.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
                         bmOut.SaveAdd(frame, ep)
+                        frame.Dispose()
                     End If
                     img = Nothing
                 Next i
                 ep.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.Flush)
                 bmOut.SaveAdd(ep)
+                bmOut.Dispose()
 
                 ' From here TEMPIMG.PDF holds only the newly scanned pages. The document that was
-                ' open before the scan was moved to TEMPIMG_ADD.PDF by Button1_Click_1. With Nuovo
-                ' no merge follows, and the scan alone becomes the document.
+                ' open before the scan was moved to TEMPIMG_ADD.PDF by Button1_Click_1. With Nuovo,
+                ' or with no document open (PaginaCorrente 0), no merge follows, and the scan alone
+                ' becomes the document.
                 Call tif2Pdf(Application.StartupPath & "\TEMPIMG.TIF", Application.StartupPath & "\TEMPIMG.PDF")
-                If optAccoda.Checked Then
+                If optAccoda.Checked And PaginaCorrente > 0 Then
                     If File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
                         If File.Exists(Application.StartupPath & "\TEMPIMG_NEW.PDF") Then
                             File.Delete(Application.StartupPath & "\TEMPIMG_NEW.PDF")
@@ -594,7 +597,7 @@ Public Class winScan
                     End If
                 End If
 
-                If optInserisci.Checked Then
+                If optInserisci.Checked And PaginaCorrente > 0 Then
                     If File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
                         If File.Exists(Application.StartupPath & "\TEMPIMG_NEW.PDF") Then
                             File.Delete(Application.StartupPath & "\TEMPIMG_NEW.PDF")
@@ -611,7 +614,7 @@ Public Class winScan
                     End If
                 End If
 
-                If optRiacquisisci.Checked Then
+                If optRiacquisisci.Checked And PaginaCorrente > 0 Then
                     If File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
                         If File.Exists(Application.StartupPath & "\TEMPIMG_NEW.PDF") Then
                             File.Delete(Application.StartupPath & "\TEMPIMG_NEW.PDF")
@@ -621,6 +624,10 @@ Public Class winScan
                             File.Delete(Application.StartupPath & "\TEMPIMG.PDF")
                         End If
                         ' Se esiste un file lo sostituisco
+                        File.Move(Application.StartupPath & "\TEMPIMG_NEW.PDF", Application.StartupPath & "\TEMPIMG.PDF")
+                        ' The page scanned again now follows the new pages, and is dropped.
+                        Call eliminaPdf(Application.StartupPath & "\TEMPIMG.PDF", Application.StartupPath & "\TEMPIMG_NEW.PDF", intNPagForInsert + pics.Count, intTotPagForInsert + pics.Count)
+                        File.Delete(Application.StartupPath & "\TEMPIMG.PDF")
                         File.Move(Application.StartupPath & "\TEMPIMG_NEW.PDF", Application.StartupPath & "\TEMPIMG.PDF")
                     End If
                 End If
@@ -714,7 +721,7 @@ Public Class winScan
         End If
 
 
-        If Not pdfViewer.PdfFileName = "" And bolModificata = True Then
+        If Not pdfViewer.PdfFileName = "" And risposta = 6 Then
             Try
                 Me.Cursor = Cursors.WaitCursor
                 nodoGriglia = frmCalveTix.albero.SelectedNode
@@ -798,7 +805,7 @@ Public Class winScan
         End If
 
 
-        If Not pdfViewer.PdfFileName = "" And bolModificata = True Then
+        If Not pdfViewer.PdfFileName = "" And risposta = 6 Then
             Try
                 Me.Cursor = Cursors.WaitCursor
                 nodoGriglia = frmCalveTix.albero.SelectedNode
@@ -936,6 +943,7 @@ Public Class winScan
                 objComn.Parameters.AddWithValue("?", lblIdRec.Text)
                 objComn.Connection = objConn
                 objComn.ExecuteNonQuery()
+                objConn.Close()
             End If
         End If
 
@@ -945,14 +953,15 @@ Public Class winScan
             If finestraDialogo.ShowDialog() = DialogResult.OK Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 System.Windows.Forms.Application.DoEvents()
-                ' PaginaCorrente is the viewer's current page, or 0 when nothing is loaded.
+                ' PaginaCorrente is the viewer's current page, or 0 when nothing is loaded: then the
+                ' chosen file becomes the document, as with Nuovo.
                 If Not pdfViewer.PdfFileName = "" Then
                     PaginaCorrente = pdfViewer.CurrentPage
                 Else
                     PaginaCorrente = 0
                 End If
 
-                If optNuovo.Checked = True Then
+                If optNuovo.Checked = True Or PaginaCorrente = 0 Then
 
                     If Not pdfViewer.PdfFileName = "" Then
                         pdfViewer.CloseFile()
@@ -969,7 +978,7 @@ Public Class winScan
                     File.Copy(finestraDialogo.FileName, Application.StartupPath & "\TEMPIMG.PDF", True)
                 End If
 
-                If optAccoda.Checked = True Then
+                If optAccoda.Checked = True And PaginaCorrente > 0 Then
                     If Not pdfViewer.PdfFileName = "" Then
                         pdfViewer.CloseFile()
                     End If
@@ -984,7 +993,7 @@ Public Class winScan
                     ' Se esiste un file lo sostituisco
                     File.Move(Application.StartupPath & "\TEMPIMG_ADD.PDF", Application.StartupPath & "\TEMPIMG.PDF")
                 End If
-                If optInserisci.Checked = True Then
+                If optInserisci.Checked = True And PaginaCorrente > 0 Then
                     ' The page count is read while the document is still open in the viewer,
                     ' before CloseFile.
                     intTotPagForInsert = pdfViewer.NumberOfPages
@@ -1281,7 +1290,7 @@ Public Class winScan
 
                         objImage3 = objImage2
 
-                        If intNPagina = 0 Then
+                        If intNPagina = 0 And counter2 = 0 Then
                             mybitMap = CType(objImage3, Bitmap)
                             mybitMap.Save(strFileNameDest, codeciInfo, encoderParameters)
                         Else
@@ -1380,6 +1389,8 @@ Public Class winScan
         Dim objConn As OleDbConnection
         Dim objComn As OleDbCommand
         Dim risposta As Integer
+        Dim intPagina As Integer
+        Dim intPagine As Integer
         Dim nodoGriglia As TreeNode = New TreeNode
         Dim nodoPadreGriglia As TreeNode = New TreeNode
 
@@ -1397,11 +1408,14 @@ Public Class winScan
         If risposta = 6 Then
             Me.Cursor = Cursors.WaitCursor
             System.Windows.Forms.Application.DoEvents()
+            ' The page shown and the page count are read while the file is still open.
+            intPagina = pdfViewer.CurrentPage
+            intPagine = pdfViewer.NumberOfPages
             pdfViewer.CloseFile()
             ' eliminaPdf needs at least two pages. With one page the whole document goes instead:
             ' the temp file and the stored rows are deleted, and the record is left without a
             ' document.
-            If pdfViewer.NumberOfPages = 1 Then
+            If intPagine = 1 Then
                 ' Devo eliminare il record
                 If System.IO.File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
                     System.IO.File.Delete(Application.StartupPath & "\TEMPIMG.PDF")
@@ -1412,6 +1426,7 @@ Public Class winScan
                 objComn.Parameters.AddWithValue("?", lblIdRec.Text)
                 objComn.Connection = objConn
                 objComn.ExecuteNonQuery()
+                objConn.Close()
             Else
                 Me.Cursor = Cursors.WaitCursor
                 System.Windows.Forms.Application.DoEvents()
@@ -1420,8 +1435,8 @@ Public Class winScan
                     System.IO.File.Delete(Application.StartupPath & "\TEMPIMG_NEW.PDF")
                 End If
                 If System.IO.File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
-                    ' CurrentPage is passed as the 1-based page to drop.
-                    Call eliminaPdf(Application.StartupPath & "\TEMPIMG.PDF", Application.StartupPath & "\TEMPIMG_NEW.PDF", pdfViewer.CurrentPage, pdfViewer.NumberOfPages)
+                    ' The page shown is the 1-based page to drop.
+                    Call eliminaPdf(Application.StartupPath & "\TEMPIMG.PDF", Application.StartupPath & "\TEMPIMG_NEW.PDF", intPagina, intPagine)
                     If File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
                         File.Delete(Application.StartupPath & "\TEMPIMG.PDF")
                     End If

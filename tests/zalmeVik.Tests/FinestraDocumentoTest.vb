@@ -27,8 +27,8 @@ Public Class FinestraDocumentoTest
     Public Sub AccodaMetteLePagineInFondoInserisciPrimaDellaPaginaMostrata()
         If Not InProcesso() Then Exit Sub
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
         finestra.optAccoda.Checked = True
+        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
         Premi(finestra, "btnAcqusisci", CreaPdf("b", "B1", "B2"))
         Assert.Equal({"A1", "A2", "A3", "B1", "B2"}, PagineMemorizzate("Casa", 1))
         Premi(finestra.pdfViewer, "btnSuccessiva")

@@ -104,7 +104,7 @@ Public Class ScannerTest
         If Not InProcesso() Then Exit Sub
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Dim grigio As Func(Of Integer, Integer, Color) = Function(x, y) If((x + y) Mod 20 < 10, Color.Black, Color.White)
-        Scansiona(finestra, finestra.optNuovo, Bmp(24, 200, 280, grigio), Bmp(1, 200, 280, grigio))
+        Scansiona(finestra, finestra.optAccoda, Bmp(24, 200, 280, grigio), Bmp(1, 200, 280, grigio))
         Assert.Equal(2, NumeroPagine("Casa", 1))
         Assert.Equal(2, finestra.pdfViewer.NumberOfPages)
         Scansiona(finestra, finestra.optAccoda, Bmp(1, 200, 280, grigio))
@@ -123,6 +123,10 @@ Public Class ScannerTest
         Scansiona(finestra, finestra.optAccoda, Bmp(1, 100, 140, Function(x, y) Color.Black))
         Assert.Equal(3, NumeroPagine("Casa", 1))
         Assert.Equal(3, finestra.pdfViewer.NumberOfPages)
+        Premi(finestra.pdfViewer, "btnSuccessiva")
+        Scansiona(finestra, finestra.optRiacquisisci, Bmp(1, 100, 140, Function(x, y) Color.Black))
+        Assert.Equal(3, NumeroPagine("Casa", 1))
+        Assert.Equal({"A1"}, PagineMemorizzate("Casa", 1))
         Directory.Delete(Cartella & "/scanner", True)
         finestra.optNuovo.Checked = True
         Premi(finestra, "btnAcqusisci", DialogResult.Yes)
