@@ -103,11 +103,11 @@ Public Class BetterDateTimePicker
             If Not IsDBNull(strValue) Then
                 Select Case innerDateFormat
                     Case DateFormatTypes.DMY
-                        Value = Format(strValue, "")
+                        Value = Format(CDate(strValue), "dd/MM/yyyy")
                     Case DateFormatTypes.MDY
-                        Value = Format(strValue, "MM/dd/yyyy")
+                        Value = Format(CDate(strValue), "MM/dd/yyyy")
                     Case DateFormatTypes.YMD
-                        Value = Format(strValue, "yyyy/MM/dd")
+                        Value = Format(CDate(strValue), "yyyy/MM/dd")
                 End Select
             Else
                 Value = Convert.DBNull
@@ -115,14 +115,14 @@ Public Class BetterDateTimePicker
         End Get
         Set(ByVal Value As Object)
             ' Clearing works through the Catch: DBNull.ToString gives an empty string, CDate
-            ' throws on it, and the stored value falls back to DBNull while the text box keeps its
-            ' old text.
+            ' throws on it, and the stored value falls back to DBNull with an empty text box.
             Try
                 strValue = Value.ToString
                 dtpDate.Value = CDate(strValue.ToString)
                 txtDate.Text = getDTPFormatedValue(strValue.ToString)
             Catch mierr As Exception
                 strValue = Convert.DBNull
+                txtDate.Text = ""
             End Try
         End Set
     End Property
@@ -135,7 +135,7 @@ Public Class BetterDateTimePicker
             If IsDBNull(strValue) Then
                 SQLValue = Convert.DBNull
             Else
-                SQLValue = Format(strValue, "yyyy/MM/dd")
+                SQLValue = Format(CDate(strValue), "yyyy/MM/dd")
             End If
         End Get
     End Property
@@ -148,6 +148,7 @@ Public Class BetterDateTimePicker
         dtpDate.Left = txtDate.Width
 
         If Me.Height > 25 Then Me.Height = 25
+        MyBase.OnResize(e)
     End Sub
 
     ''' <summary>
@@ -200,11 +201,13 @@ Public Class BetterDateTimePicker
 
     Private Sub txtDate_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDate.Leave
         Try
-            ' The blank-mask text and a True Checked both skip parsing, so the stored value is
-            ' left as it was.
+            ' A True Checked skips parsing and leaves the stored value as it was; the blank-mask
+            ' text clears it.
             If txtDate.Text <> "  /  /" And Checked = False Then
                 dtpDate.Value = CDate(txtDate.Text)
                 strValue = dtpDate.Value
+            ElseIf txtDate.Text = "  /  /" Then
+                clear()
             End If
             txtDate.ForeColor = Color.Black
             ValidInput = True
@@ -215,7 +218,7 @@ Public Class BetterDateTimePicker
     End Sub
 
     Private Sub dtpDate_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.CloseUp
-        txtDate.Text = CStr(dtpDate.Value)
+        txtDate.Text = getDTPFormatedValue(CStr(dtpDate.Value))
         strValue = dtpDate.Value
 
         RaiseEvent CloseUp(sender, e)

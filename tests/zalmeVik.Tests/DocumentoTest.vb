@@ -63,10 +63,11 @@ Public Class DocumentoTest
                                             Assert.False(f.dtpDataArrivo.isValid)
                                             Assert.Equal(Color.Red, f.dtpDataArrivo.txtDate.ForeColor)
                                             Premi(f, "btnSalva", DialogResult.OK)
+                                            Digita(f.dtpDataArrivo, Format(Today, "dd/MM/yyyy"))
+                                            Assert.True(f.dtpDataArrivo.isValid)
                                             Digita(f.dtpDataArrivo, "29/02/2024")
                                             Assert.True(f.dtpDataArrivo.isValid)
                                             Digita(f.dtpDataArrivo, "  /  /")
-                                            f.dtpDataArrivo.clear()
                                             Assert.Equal(DBNull.Value, f.dtpDataArrivo.Value)
                                             f.txtOggetto.Text = "Senza date"
                                             Premi(f, "btnSalva")
