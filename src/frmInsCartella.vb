@@ -87,6 +87,7 @@ Public Class frmInsCartella
             MsgBox("Errore in fase di inserimento della cartella nel DB!" & vbCrLf & _
             "Descrizione Errore " & ex.Message.ToString & vbCrLf & _
             "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            objConnection.Close()
         End Try
     End Sub
 

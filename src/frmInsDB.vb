@@ -8,7 +8,10 @@ Public Class frmInsDB
 #End Region
 
 #Region "Funzioni private"
-    Private Sub creaDB(ByVal strPathDB As String)
+    ''' <summary>
+    ''' True once the database file and its tables are made; False after the error message.
+    ''' </summary>
+    Private Function creaDB(ByVal strPathDB As String) As Boolean
         Dim objCat As New ADOX.Catalog
         Dim objTable As New ADOX.Table
         Try
@@ -97,12 +100,14 @@ Public Class frmInsDB
             End If
 
             objCat = Nothing
+            creaDB = True
         Catch ex As Exception
             MsgBox("Errore in fase di creazione del DB!" & Chr(13) & Chr(10) _
             & "Descrizione Errore " & ex.Message.ToString _
             & Chr(13) & Chr(10) & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            If Not IsNothing(objCat.ActiveConnection) Then objCat.ActiveConnection.close()
         End Try
-    End Sub
+    End Function
 #End Region
 
 #Region "Procedure Form"
@@ -147,7 +152,10 @@ Public Class frmInsDB
             Exit Sub
         End If
 
-        creaDB(Application.StartupPath & "\DB\" & txtNomeDB.Text & ".dod")
+        If Not creaDB(Application.StartupPath & "\DB\" & txtNomeDB.Text & ".dod") Then
+            Me.Cursor = Cursors.Default
+            Exit Sub
+        End If
 
         ' The new archive is added under the first root node of the main tree.
         c = frmCalveTix.albero.Nodes(0)

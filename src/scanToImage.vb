@@ -92,7 +92,8 @@ Public Class scanToImage
         Marshal.PtrToStructure(bmpptr, bmi)
 
         ' Figure Rectangle
-        bmprect.X = bmprect.Y = 0
+        bmprect.X = 0
+        bmprect.Y = 0
         bmprect.Width = bmi.biWidth
         bmprect.Height = bmi.biHeight
 
