@@ -30,6 +30,7 @@ Public Class AlberoTest
         Assert.Equal({"Specificare un nome valido per il Database!", "Carattere nome valido nel nome del Database (*)!",
                       "Database già presente in calveTix!", "Esiste già un Database in calveTix con il nome specificato!"}, Messaggi.Take(4))
         Assert.StartsWith("Errore in fase di creazione del DB!", Messaggi(4))
+        Assert.Equal(5, Messaggi.Count)
         Assert.Equal("D", Nodo("Casa").Tag)
         Assert.Equal({"Casa", "0"}, Principale.albero.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         Assert.Equal({"0.dod", "Casa.dod", "Ufficio.dod"}, Directory.GetFiles(Cartella & "/DB").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
