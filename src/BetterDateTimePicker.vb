@@ -13,7 +13,7 @@ Public Class BetterDateTimePicker
     ''' <summary>
     ''' Holds DBNull when empty; otherwise a string or Date, depending on which path set it.
     ''' </summary>
-    Private strValue As Object = Convert.DBNull
+    Private objValue As Object = Convert.DBNull
     Private innerDateFormat As Short
     Private boptional As Boolean = False
     Private bAllowNull As Boolean = True
@@ -80,19 +80,19 @@ Public Class BetterDateTimePicker
     ''' </summary>
     Public ReadOnly Property Day() As Short
         Get
-            Day = IIf(IsDBNull(strValue), 0, dtpDate.Value.Day)
+            Day = IIf(IsDBNull(objValue), 0, dtpDate.Value.Day)
         End Get
     End Property
 
     Public ReadOnly Property Month() As Short
         Get
-            Month = IIf(IsDBNull(strValue), 0, dtpDate.Value.Month)
+            Month = IIf(IsDBNull(objValue), 0, dtpDate.Value.Month)
         End Get
     End Property
 
     Public ReadOnly Property Year() As Short
         Get
-            Year = IIf(IsDBNull(strValue), 0, dtpDate.Value.Year)
+            Year = IIf(IsDBNull(objValue), 0, dtpDate.Value.Year)
         End Get
     End Property
 
@@ -100,14 +100,14 @@ Public Class BetterDateTimePicker
         Get
             Value = Nothing
 
-            If Not IsDBNull(strValue) Then
+            If Not IsDBNull(objValue) Then
                 Select Case innerDateFormat
                     Case DateFormatTypes.DMY
-                        Value = Format(CDate(strValue), "dd/MM/yyyy")
+                        Value = Format(CDate(objValue), "dd/MM/yyyy")
                     Case DateFormatTypes.MDY
-                        Value = Format(CDate(strValue), "MM/dd/yyyy")
+                        Value = Format(CDate(objValue), "MM/dd/yyyy")
                     Case DateFormatTypes.YMD
-                        Value = Format(CDate(strValue), "yyyy/MM/dd")
+                        Value = Format(CDate(objValue), "yyyy/MM/dd")
                 End Select
             Else
                 Value = Convert.DBNull
@@ -117,11 +117,11 @@ Public Class BetterDateTimePicker
             ' Clearing works through the Catch: DBNull.ToString gives an empty string, CDate
             ' throws on it, and the stored value falls back to DBNull with an empty text box.
             Try
-                strValue = Value.ToString
-                dtpDate.Value = CDate(strValue.ToString)
-                txtDate.Text = getDTPFormatedValue(strValue.ToString)
+                objValue = Value.ToString
+                dtpDate.Value = CDate(objValue.ToString)
+                txtDate.Text = getDTPFormatedValue(objValue.ToString)
             Catch mierr As Exception
-                strValue = Convert.DBNull
+                objValue = Convert.DBNull
                 txtDate.Text = ""
             End Try
         End Set
@@ -132,10 +132,10 @@ Public Class BetterDateTimePicker
     ''' </summary>
     Public ReadOnly Property SQLValue() As Object
         Get
-            If IsDBNull(strValue) Then
+            If IsDBNull(objValue) Then
                 SQLValue = Convert.DBNull
             Else
-                SQLValue = Format(CDate(strValue), "yyyy/MM/dd")
+                SQLValue = Format(CDate(objValue), "yyyy/MM/dd")
             End If
         End Get
     End Property
@@ -205,7 +205,7 @@ Public Class BetterDateTimePicker
             ' text clears it.
             If txtDate.Text <> "  /  /" And Checked = False Then
                 dtpDate.Value = CDate(txtDate.Text)
-                strValue = dtpDate.Value
+                objValue = dtpDate.Value
             ElseIf txtDate.Text = "  /  /" Then
                 clear()
             End If
@@ -219,7 +219,7 @@ Public Class BetterDateTimePicker
 
     Private Sub dtpDate_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.CloseUp
         txtDate.Text = getDTPFormatedValue(CStr(dtpDate.Value))
-        strValue = dtpDate.Value
+        objValue = dtpDate.Value
 
         RaiseEvent CloseUp(sender, e)
 
@@ -228,7 +228,7 @@ Public Class BetterDateTimePicker
     Private Sub dtpDate_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.TextChanged
         Try
             txtDate.Text = getDTPFormatedValue(CStr(dtpDate.Value))
-            strValue = dtpDate.Value
+            objValue = dtpDate.Value
             txtDate.ForeColor = Color.Black
             ValidInput = True
 

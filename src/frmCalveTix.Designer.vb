@@ -30,7 +30,7 @@ Partial Class frmCalveTix
         Me.btnRicercaAlbero = New System.Windows.Forms.Button
         Me.listaImmagini16 = New System.Windows.Forms.ImageList(Me.components)
         Me.Label1 = New System.Windows.Forms.Label
-        Me.txtRiceracAlbero = New System.Windows.Forms.TextBox
+        Me.txtRicercaAlbero = New System.Windows.Forms.TextBox
         Me.btnRefresh = New System.Windows.Forms.Button
         Me.btnTogCartella = New System.Windows.Forms.Button
         Me.btnAggCartella = New System.Windows.Forms.Button
@@ -39,7 +39,7 @@ Partial Class frmCalveTix
         Me.griglia = New System.Windows.Forms.DataGridView
         Me.pannelloAltoDx = New System.Windows.Forms.Panel
         Me.Label2 = New System.Windows.Forms.Label
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.btnEsci = New System.Windows.Forms.Button
         Me.btnRipara = New System.Windows.Forms.Button
         Me.btnRefreshGriglia = New System.Windows.Forms.Button
         Me.btnTogDoc = New System.Windows.Forms.Button
@@ -130,7 +130,7 @@ Partial Class frmCalveTix
         Me.pannelloAltoSx.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.pannelloAltoSx.Controls.Add(Me.btnRicercaAlbero)
         Me.pannelloAltoSx.Controls.Add(Me.Label1)
-        Me.pannelloAltoSx.Controls.Add(Me.txtRiceracAlbero)
+        Me.pannelloAltoSx.Controls.Add(Me.txtRicercaAlbero)
         Me.pannelloAltoSx.Controls.Add(Me.btnRefresh)
         Me.pannelloAltoSx.Controls.Add(Me.btnTogCartella)
         Me.pannelloAltoSx.Controls.Add(Me.btnAggCartella)
@@ -174,12 +174,12 @@ Partial Class frmCalveTix
         Me.Label1.TabIndex = 6
         Me.Label1.Text = "Ricerca nell'albero:"
         '
-        'txtRiceracAlbero
+        'txtRicercaAlbero
         '
-        Me.txtRiceracAlbero.Location = New System.Drawing.Point(112, 56)
-        Me.txtRiceracAlbero.Name = "txtRiceracAlbero"
-        Me.txtRiceracAlbero.Size = New System.Drawing.Size(150, 20)
-        Me.txtRiceracAlbero.TabIndex = 5
+        Me.txtRicercaAlbero.Location = New System.Drawing.Point(112, 56)
+        Me.txtRicercaAlbero.Name = "txtRicercaAlbero"
+        Me.txtRicercaAlbero.Size = New System.Drawing.Size(150, 20)
+        Me.txtRicercaAlbero.TabIndex = 5
         '
         'btnRefresh
         '
@@ -272,7 +272,7 @@ Partial Class frmCalveTix
         '
         Me.pannelloAltoDx.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.pannelloAltoDx.Controls.Add(Me.Label2)
-        Me.pannelloAltoDx.Controls.Add(Me.Button1)
+        Me.pannelloAltoDx.Controls.Add(Me.btnEsci)
         Me.pannelloAltoDx.Controls.Add(Me.btnRipara)
         Me.pannelloAltoDx.Controls.Add(Me.btnRefreshGriglia)
         Me.pannelloAltoDx.Controls.Add(Me.btnTogDoc)
@@ -295,16 +295,16 @@ Partial Class frmCalveTix
         Me.Label2.Text = "Per spostare un documento in un'altra cartella effettuare Drag-Drop con il tasto d" & _
             "estro del mouse dalla riga alla cartella"
         '
-        'Button1
+        'btnEsci
         '
-        Me.Button1.ImageIndex = 24
-        Me.Button1.ImageList = Me.listaImmagini32
-        Me.Button1.Location = New System.Drawing.Point(432, 8)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(47, 42)
-        Me.Button1.TabIndex = 12
-        Me.toolTipBtn.SetToolTip(Me.Button1, "Esci da calveTix Evo")
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnEsci.ImageIndex = 24
+        Me.btnEsci.ImageList = Me.listaImmagini32
+        Me.btnEsci.Location = New System.Drawing.Point(432, 8)
+        Me.btnEsci.Name = "btnEsci"
+        Me.btnEsci.Size = New System.Drawing.Size(47, 42)
+        Me.btnEsci.TabIndex = 12
+        Me.toolTipBtn.SetToolTip(Me.btnEsci, "Esci da calveTix Evo")
+        Me.btnEsci.UseVisualStyleBackColor = True
         '
         'btnRipara
         '
@@ -427,9 +427,9 @@ Partial Class frmCalveTix
     Friend WithEvents finestraDialogo As System.Windows.Forms.OpenFileDialog
     Friend WithEvents finestraDialogoSave As System.Windows.Forms.SaveFileDialog
     Friend WithEvents tempo As System.Windows.Forms.Timer
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnEsci As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents txtRiceracAlbero As System.Windows.Forms.TextBox
+    Friend WithEvents txtRicercaAlbero As System.Windows.Forms.TextBox
     Friend WithEvents btnRicercaAlbero As System.Windows.Forms.Button
     Friend WithEvents Label2 As System.Windows.Forms.Label
 End Class

@@ -19,8 +19,8 @@ Public Class frmCalveTix
     ''' Database name and folder id of the grid row whose image button was last clicked;
     ''' reloadGriglia reads them.
     ''' </summary>
-    Public nodoPadre As String
-    Public nodoSel As String
+    Public strDBGriglia As String
+    Public strCartellaGriglia As String
     Public bolRicercaAlbero As Boolean = False
     ''' <summary>
     ''' Folder id and database name of the folder shown in the grid, set in albero_AfterSelect.
@@ -151,15 +151,15 @@ Public Class frmCalveTix
     End Sub
 
     ''' <summary>
-    ''' Reloads the folder from the last image button click. nodoPadre holds the database name and
-    ''' nodoSel the folder id, both set in griglia_CellContentClick.
+    ''' Reloads the folder from the last image button click. strDBGriglia holds the database name and
+    ''' strCartellaGriglia the folder id, both set in griglia_CellContentClick.
     ''' </summary>
     Public Sub reloadGriglia()
         Dim strSQL As String
         strSQL = "SELECT Documenti.IDRec, Documenti.DataArrivo, Documenti.DataOriginale, Documenti.ProtocolloOriginale, Documenti.Mittente, Documenti.Oggetto, Documenti.Annotazioni, iif(NOT isnull(Immagini.IDRec),'VISUALIZZA','INSERISCI') AS IDIMMAGINE, Locazione "
         strSQL &= "FROM Documenti LEFT JOIN Immagini ON Documenti.IDRec = Immagini.IDDocumento "
-        strSQL &= "WHERE Documenti.IDCartella = " & Me.nodoSel
-        rinfrescaGriglia(strSQL, Me.nodoPadre)
+        strSQL &= "WHERE Documenti.IDCartella = " & Me.strCartellaGriglia
+        rinfrescaGriglia(strSQL, Me.strDBGriglia)
         ' No row stays selected after a reload, so editing or deleting needs the user to pick a
         ' row first.
         If Me.griglia.SelectedRows.Count > 0 Then
@@ -326,7 +326,7 @@ Public Class frmCalveTix
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAggCartella.Click
+    Private Sub btnAggCartella_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAggCartella.Click
         Dim tnNodoSel As TreeNode = Me.albero.SelectedNode
         Dim fInsCartella As New frmInsCartella
         Dim strTipoNodo As String
@@ -366,7 +366,7 @@ Public Class frmCalveTix
     Private Sub btnTogDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTogDB.Click
         Dim nodoPadre As TreeNode
         Dim strNomeNodo As String = ""
-        Dim strAdvice As Boolean = False
+        Dim bolDBSelezionato As Boolean = False
         Dim tnc As TreeNode
         nodoPadre = Me.albero.Nodes(0)
         If nodoPadre.Nodes.Count = 0 Then
@@ -389,17 +389,17 @@ Public Class frmCalveTix
                         ' removed, and the .dod file is deleted afterwards.
                         tnc.Remove()
                         cancellaDB(strNomeNodo)
-                        strAdvice = True
+                        bolDBSelezionato = True
                         Me.Cursor = Cursors.Default
                         Exit For
                     End If
                     ' This is set also when the user answers No, so the "select a database"
                     ' message appears only when no database node was selected.
-                    strAdvice = True
+                    bolDBSelezionato = True
                 End If
             End If
         Next
-        If strAdvice = False Then
+        If bolDBSelezionato = False Then
             MsgBox("Selezionare un Database per eliminarlo!", MsgBoxStyle.Information, Application.ProductName)
         End If
     End Sub
@@ -592,10 +592,10 @@ Public Class frmCalveTix
                 Me.Cursor = Cursors.WaitCursor
                 nodoSel = Me.albero.SelectedNode
                 pNodo = nodoSel.Parent
-                Me.nodoPadre = pNodo.Text
+                Me.strDBGriglia = pNodo.Text
                 ' A folder Tag is "C" followed by the folder id, so everything after the first
                 ' character is the id. reloadGriglia reads these two fields later.
-                Me.nodoSel = nodoSel.Tag.ToString.Substring(1)
+                Me.strCartellaGriglia = nodoSel.Tag.ToString.Substring(1)
                 ' With FullRowSelect and MultiSelect off, clicking the button selects its row, so
                 ' SelectedRows(0) is the clicked row. Cell 0 holds IDRec.
                 xWinForm.avvia(griglia.SelectedRows.Item(0).Cells(0).Value.ToString)
@@ -750,7 +750,7 @@ Public Class frmCalveTix
         If intMsgRes = vbYes Then
             Me.Cursor = Cursors.WaitCursor
             Dim fRipara As New frmRipara
-            Dim frmLDD As New frmLoadCalveTix()
+            Dim frmLoad As New frmLoadCalveTix()
             fRipara.ShowDialog()
             Me.griglia.Columns.Clear()
             Me.griglia.Refresh()
@@ -758,7 +758,7 @@ Public Class frmCalveTix
             Me.albero.Refresh()
             Me.albero.Nodes.Add("0", "calveTix Evo")
             Me.albero.Nodes(0).Tag = "R"
-            frmLDD.ShowDialog()
+            frmLoad.ShowDialog()
             MsgBox("Operazione di riparazione eseguita con successo!", MsgBoxStyle.Information, Application.ProductName)
             Me.Cursor = Cursors.Default
         End If
@@ -780,13 +780,13 @@ Public Class frmCalveTix
     ''' <summary>
     ''' End ends the process at once, and FormClosing is not raised.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnEsci_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEsci.Click
         End
     End Sub
 
     Private Sub btnRicercaAlbero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRicercaAlbero.Click
 
-        If txtRiceracAlbero.Text = "" Then
+        If txtRicercaAlbero.Text = "" Then
             MsgBox("Specificare cosa ricercare", MsgBoxStyle.Information, Application.ProductName)
             griglia.Focus()
             Exit Sub
@@ -806,7 +806,7 @@ Public Class frmCalveTix
         ' stores 2. The next click selects entry 3 and stores 4.
         If intIndiceNodo <= UBound(strNodi) Then
             For i As Integer = intIndiceNodo To UBound(strNodi)
-                If strNodi(i).strNodo.ToUpper().IndexOf(txtRiceracAlbero.Text.ToUpper()) <> -1 Then
+                If strNodi(i).strNodo.ToUpper().IndexOf(txtRicercaAlbero.Text.ToUpper()) <> -1 Then
                     ' The match is made on the text, but the node is found again by Name, because
                     ' folders in different databases can share a text. The Name values come from
                     ' the intContaNomi counter and are expected to be unique.
@@ -821,7 +821,7 @@ Public Class frmCalveTix
         ' going back to 1 makes the next search start from the top.
         If bolRicercaAlbero = False Then
             MsgBox("Raggiunta la fine dell'albero!", MsgBoxStyle.Exclamation, Application.ProductName)
-            Me.txtRiceracAlbero.Text = ""
+            Me.txtRicercaAlbero.Text = ""
             intIndiceNodo = 1
         End If
 
@@ -856,8 +856,8 @@ Public Class frmCalveTix
             Dim theTree As TreeView = CType(sender, TreeView)
             Dim tnDest As TreeNode = theTree.GetNodeAt(theTree.PointToClient(New Point(e.X, e.Y)))
             Dim tnDestPadre As TreeNode = tnDest.Parent
-            Dim i As Integer
-            i = MsgBox("Confermi lo spostamento in " & tnDestPadre.Text & " ==> " & tnDest.Text & " ?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
+            Dim intMsgRes As Integer
+            intMsgRes = MsgBox("Confermi lo spostamento in " & tnDestPadre.Text & " ==> " & tnDest.Text & " ?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
             ' un pò complesso il discorso del drag&drop ...
             ' bisogna vedere in che modo potrebbe conveniente permetterlo all'utente e in che modo è più
             ' semplice per l'utente.
@@ -870,7 +870,7 @@ Public Class frmCalveTix
             ' ciò potrebbe tuttavia causare più BUG di quanti ne vorremmo risolvere, mentre
             ' un algoritmo di drag&drop tra l'albero e la griglia ha comunque una migliore affidabilita e
             ' certezza dei risultati.
-            If i = vbYes Then
+            If intMsgRes = vbYes Then
                 If bolDemo = True Then
                     adoconncount.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source = " & _
                         Application.StartupPath & "\DB\" & tnDestPadre.Text & ".dod"
@@ -927,7 +927,7 @@ Public Class frmCalveTix
         End If
     End Sub
 
-    Private Sub txtRiceracAlbero_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRiceracAlbero.TextChanged
+    Private Sub txtRicercaAlbero_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRicercaAlbero.TextChanged
         ' Any new text restarts the search at index 1, the first real entry.
         intIndiceNodo = 1
     End Sub

@@ -116,8 +116,8 @@ Public Class frmInsDocumento
             Me.Cursor = Cursors.Default
             If strIdRec = "" Then
                 ' The grid of the main window shows the new row at once.
-                frmCalveTix.nodoPadre = tnNodoSel.Parent.Text
-                frmCalveTix.nodoSel = tnNodoSel.Tag.ToString.Substring(1)
+                frmCalveTix.strDBGriglia = tnNodoSel.Parent.Text
+                frmCalveTix.strCartellaGriglia = tnNodoSel.Tag.ToString.Substring(1)
                 frmCalveTix.reloadGriglia()
             End If
             Me.Close()

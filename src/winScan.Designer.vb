@@ -20,7 +20,7 @@ Partial Class winScan
         Me.GroupBox4 = New System.Windows.Forms.GroupBox
         Me.lblIdRec = New System.Windows.Forms.Label
         Me.lblTipoProto = New System.Windows.Forms.Label
-        Me.btnAcqusisci = New System.Windows.Forms.Button
+        Me.btnAcquisisci = New System.Windows.Forms.Button
         Me.listaImmagini = New System.Windows.Forms.ImageList(Me.components)
         Me.btnSetScanner = New System.Windows.Forms.Button
         Me.optDaScanner = New System.Windows.Forms.RadioButton
@@ -99,7 +99,7 @@ Partial Class winScan
         '
         Me.GroupBox4.Controls.Add(Me.lblIdRec)
         Me.GroupBox4.Controls.Add(Me.lblTipoProto)
-        Me.GroupBox4.Controls.Add(Me.btnAcqusisci)
+        Me.GroupBox4.Controls.Add(Me.btnAcquisisci)
         Me.GroupBox4.Controls.Add(Me.btnSetScanner)
         Me.GroupBox4.Controls.Add(Me.optDaScanner)
         Me.GroupBox4.Controls.Add(Me.optDaFile)
@@ -129,19 +129,19 @@ Partial Class winScan
         Me.lblTipoProto.TabIndex = 5
         Me.lblTipoProto.Visible = False
         '
-        'btnAcqusisci
+        'btnAcquisisci
         '
-        Me.btnAcqusisci.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.btnAcqusisci.ImageIndex = 74
-        Me.btnAcqusisci.ImageList = Me.listaImmagini
-        Me.btnAcqusisci.Location = New System.Drawing.Point(9, 241)
-        Me.btnAcqusisci.Name = "btnAcqusisci"
-        Me.btnAcqusisci.Size = New System.Drawing.Size(100, 46)
-        Me.btnAcqusisci.TabIndex = 4
-        Me.btnAcqusisci.Text = "&Acqusisci"
-        Me.btnAcqusisci.TextAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.tipTool.SetToolTip(Me.btnAcqusisci, "Acquisisci il documento")
-        Me.btnAcqusisci.UseVisualStyleBackColor = True
+        Me.btnAcquisisci.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnAcquisisci.ImageIndex = 74
+        Me.btnAcquisisci.ImageList = Me.listaImmagini
+        Me.btnAcquisisci.Location = New System.Drawing.Point(9, 241)
+        Me.btnAcquisisci.Name = "btnAcquisisci"
+        Me.btnAcquisisci.Size = New System.Drawing.Size(100, 46)
+        Me.btnAcquisisci.TabIndex = 4
+        Me.btnAcquisisci.Text = "&Acqusisci"
+        Me.btnAcquisisci.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.tipTool.SetToolTip(Me.btnAcquisisci, "Acquisisci il documento")
+        Me.btnAcquisisci.UseVisualStyleBackColor = True
         '
         'listaImmagini
         '
@@ -478,7 +478,7 @@ Partial Class winScan
     Friend WithEvents optRiacquisisci As System.Windows.Forms.RadioButton
     Friend WithEvents optDaScanner As System.Windows.Forms.RadioButton
     Friend WithEvents optDaFile As System.Windows.Forms.RadioButton
-    Friend WithEvents btnAcqusisci As System.Windows.Forms.Button
+    Friend WithEvents btnAcquisisci As System.Windows.Forms.Button
     Friend WithEvents btnSetScanner As System.Windows.Forms.Button
     Friend WithEvents finestraDialogo As System.Windows.Forms.OpenFileDialog
     Friend WithEvents lblTipoProto As System.Windows.Forms.Label

@@ -576,7 +576,7 @@ Public Class winScan
                 bmOut.Dispose()
 
                 ' From here TEMPIMG.PDF holds only the newly scanned pages. The document that was
-                ' open before the scan was moved to TEMPIMG_ADD.PDF by Button1_Click_1. With Nuovo,
+                ' open before the scan was moved to TEMPIMG_ADD.PDF by btnAcquisisci_Click. With Nuovo,
                 ' or with no document open (PaginaCorrente 0), no merge follows, and the scan alone
                 ' becomes the document.
                 Call tif2Pdf(Application.StartupPath & "\TEMPIMG.TIF", Application.StartupPath & "\TEMPIMG.PDF")
@@ -602,7 +602,7 @@ Public Class winScan
                         If File.Exists(Application.StartupPath & "\TEMPIMG_NEW.PDF") Then
                             File.Delete(Application.StartupPath & "\TEMPIMG_NEW.PDF")
                         End If
-                        ' intNPagForInsert and intTotPagForInsert were captured in Button1_Click_1
+                        ' intNPagForInsert and intTotPagForInsert were captured in btnAcquisisci_Click
                         ' before Acquire, while the document was still open in the viewer. This
                         ' handler runs later, after the viewer file has been closed.
                         Call inserisciPdf(Application.StartupPath & "\TEMPIMG_ADD.PDF", Application.StartupPath & "\TEMPIMG.PDF", Application.StartupPath & "\TEMPIMG_NEW.PDF", intNPagForInsert, intTotPagForInsert)
@@ -870,7 +870,7 @@ Public Class winScan
     ''' <summary>
     ''' Mails TEMPIMG.PDF from disk, so it needs both a file in the viewer and the file on disk.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEmail.Click
+    Private Sub btnEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEmail.Click
         Dim mailMessage As sendMapiMail = New sendMapiMail(Application.StartupPath & "\TEMPIMG.PDF")
         If pdfViewer.PdfFileName = "" Then
             MsgBox("Niente da Inviare!", MsgBoxStyle.Information)
@@ -889,7 +889,7 @@ Public Class winScan
     ''' <summary>
     ''' Riacquisisci is enabled only for scanner input.
     ''' </summary>
-    Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optDaScanner.CheckedChanged
+    Private Sub optDaScanner_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optDaScanner.CheckedChanged
         If optDaScanner.Checked = True Then
             btnSetScanner.Enabled = True
             optInserisci.Enabled = True
@@ -910,7 +910,7 @@ Public Class winScan
     ''' the scanner, the current document is set aside in TEMPIMG_ADD.PDF, and the merge finishes in
     ''' PreFilterMessage when TWAIN delivers the pages.
     ''' </summary>
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAcqusisci.Click
+    Private Sub btnAcquisisci_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAcquisisci.Click
         Dim objConn As OleDbConnection
         Dim objComn As OleDbCommand
         Dim risposta As Integer
@@ -1108,17 +1108,17 @@ Public Class winScan
         Dim objImage As System.Drawing.Image
         Dim objImage2 As System.Drawing.Image
         Dim objFrame As System.Drawing.Bitmap
-        Dim codeciInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
+        Dim codecInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
         Dim encoderParameters As System.Drawing.Imaging.EncoderParameters
         Dim transParam As Imaging.Encoder
         Dim mybitMap As System.Drawing.Bitmap = Nothing
         encoderParameters = New EncoderParameters(1)
         transParam = Imaging.Encoder.SaveFlag
-        Dim inViewer As Boolean = False
+        Dim bolPrimaSalvata As Boolean = False
 
         For Each y As ImageCodecInfo In ImageCodecInfo.GetImageEncoders()
             If y.MimeType = "image/tiff" Then
-                codeciInfo = y
+                codecInfo = y
             End If
         Next
         encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.MultiFrame)
@@ -1151,14 +1151,14 @@ Public Class winScan
 
                     objImage2 = objImage
 
-                    If inViewer Then
+                    If bolPrimaSalvata Then
                         objFrame = CType(objImage2, Bitmap)
                         encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
                         mybitMap.SaveAdd(objFrame, encoderParameters)
                     Else
                         mybitMap = CType(objImage2, Bitmap)
-                        mybitMap.Save(strFileNameDest, codeciInfo, encoderParameters)
-                        inViewer = True
+                        mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
+                        bolPrimaSalvata = True
                     End If
 
                     objImage2 = Nothing
@@ -1236,7 +1236,7 @@ Public Class winScan
         Dim objImage2 As System.Drawing.Image
         Dim objImage3 As System.Drawing.Image
         Dim objFrame As System.Drawing.Bitmap
-        Dim codeciInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
+        Dim codecInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
         Dim encoderParameters As System.Drawing.Imaging.EncoderParameters
         Dim transParam As Imaging.Encoder
         Dim mybitMap As System.Drawing.Bitmap = Nothing
@@ -1245,7 +1245,7 @@ Public Class winScan
 
         For Each y As ImageCodecInfo In ImageCodecInfo.GetImageEncoders()
             If y.MimeType = "image/tiff" Then
-                codeciInfo = y
+                codecInfo = y
             End If
         Next
         encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.MultiFrame)
@@ -1292,7 +1292,7 @@ Public Class winScan
 
                         If intNPagina = 0 And counter2 = 0 Then
                             mybitMap = CType(objImage3, Bitmap)
-                            mybitMap.Save(strFileNameDest, codeciInfo, encoderParameters)
+                            mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                         Else
                             objFrame = CType(objImage3, Bitmap)
                             encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
@@ -1311,7 +1311,7 @@ Public Class winScan
 
                     If counter1 = 0 And Not intNPagina = 0 Then
                         mybitMap = CType(objImage3, Bitmap)
-                        mybitMap.Save(strFileNameDest, codeciInfo, encoderParameters)
+                        mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                     Else
                         objFrame = CType(objImage3, Bitmap)
                         encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
@@ -1344,7 +1344,7 @@ Public Class winScan
 
                 If counter1 = 0 And Not System.IO.File.Exists(strFileNameOrig) Then
                     mybitMap = CType(objImage3, Bitmap)
-                    mybitMap.Save(strFileNameDest, codeciInfo, encoderParameters)
+                    mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                 Else
                     objFrame = CType(objImage3, Bitmap)
                     encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)

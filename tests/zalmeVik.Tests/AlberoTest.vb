@@ -131,15 +131,15 @@ Public Class AlberoTest
         Avvia("Casa", "Ufficio")
         NuovaCartella("Casa", "Bollette")
         NuovaCartella("Ufficio", "Tasse casa")
-        Principale.txtRiceracAlbero.Text = "CASA"
+        Principale.txtRicercaAlbero.Text = "CASA"
         Premi(Principale, "btnRicercaAlbero")
         Assert.Same(Nodo("Casa"), Principale.albero.SelectedNode)
         Premi(Principale, "btnRicercaAlbero")
         Assert.Same(Nodo("Ufficio", "Tasse casa"), Principale.albero.SelectedNode)
         Premi(Principale, "btnRicercaAlbero", DialogResult.OK)
         Assert.Equal({"Raggiunta la fine dell'albero!"}, Messaggi)
-        Assert.Equal("", Principale.txtRiceracAlbero.Text)
-        Principale.txtRiceracAlbero.Text = "casa"
+        Assert.Equal("", Principale.txtRicercaAlbero.Text)
+        Principale.txtRicercaAlbero.Text = "casa"
         Premi(Principale, "btnRicercaAlbero")
         Assert.Same(Nodo("Casa"), Principale.albero.SelectedNode)
     End Sub

@@ -9,7 +9,7 @@ Public Class FinestraDocumentoTest
         Assert.True(finestra.Visible)
         Assert.False(Principale.Visible)
         Assert.True(finestra.pdfViewer.PdfFileName = "")
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("a", "A1", "A2", "A3"))
         Assert.Equal({"A1", "A2", "A3"}, PagineMemorizzate("Casa", 1))
         Assert.Equal({3, 1}, {finestra.pdfViewer.NumberOfPages, finestra.pdfViewer.CurrentPage})
         Premi(finestra.pdfViewer, "btnSuccessiva")
@@ -28,16 +28,16 @@ Public Class FinestraDocumentoTest
         If Not InProcesso() Then Exit Sub
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         finestra.optAccoda.Checked = True
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
-        Premi(finestra, "btnAcqusisci", CreaPdf("b", "B1", "B2"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("a", "A1", "A2", "A3"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("b", "B1", "B2"))
         Assert.Equal({"A1", "A2", "A3", "B1", "B2"}, PagineMemorizzate("Casa", 1))
         Premi(finestra.pdfViewer, "btnSuccessiva")
         finestra.optInserisci.Checked = True
-        Premi(finestra, "btnAcqusisci", CreaPdf("c", "C1"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("c", "C1"))
         Assert.Equal({"A1", "C1", "A2", "A3", "B1", "B2"}, PagineMemorizzate("Casa", 1))
         Assert.Equal(6, finestra.pdfViewer.NumberOfPages)
         finestra.optNuovo.Checked = True
-        Premi(finestra, "btnAcqusisci", DialogResult.Yes, CreaPdf("d", "D1"))
+        Premi(finestra, "btnAcquisisci", DialogResult.Yes, CreaPdf("d", "D1"))
         Assert.Equal({"D1"}, PagineMemorizzate("Casa", 1))
     End Sub
 
@@ -46,7 +46,7 @@ Public Class FinestraDocumentoTest
         If Not InProcesso() Then Exit Sub
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnEliminaPagina", DialogResult.OK)
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2", "A3"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("a", "A1", "A2", "A3"))
         Premi(finestra.pdfViewer, "btnUltima")
         Premi(finestra, "btnEliminaPagina", DialogResult.Yes)
         Assert.Equal({"A1", "A2"}, PagineMemorizzate("Casa", 1))
@@ -65,7 +65,7 @@ Public Class FinestraDocumentoTest
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
         Premi(finestra, "btnPdf", DialogResult.OK)
         Assert.Equal({"Niente da esportare!"}, Messaggi)
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("a", "A1", "A2"))
         If File.Exists(Cartella & "/esportato.pdf") Then File.Delete(Cartella & "/esportato.pdf")
         Premi(finestra, "btnPdf", Cartella & "/esportato.pdf")
         Assert.Equal({"A1", "A2"}, Pagine(Cartella & "/esportato.pdf"))

@@ -12,7 +12,7 @@ Public Class MailTest
         Environment.SetEnvironmentVariable("MAPI_ADDRESSBOOK", Cartella & "/rubrica.txt")
         Environment.SetEnvironmentVariable("MAPI_OUTBOX", Cartella & "/uscita")
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("a", "A1", "A2"))
         Return finestra
     End Function
 

@@ -80,7 +80,7 @@ Public Class ScannerTest
         finestra.optDaScanner.Checked = True
         opzione.Checked = True
         Premi(finestra, "btnSetScanner")
-        Premi(finestra, "btnAcqusisci")
+        Premi(finestra, "btnAcquisisci")
         Dim fine As Date = Now.AddSeconds(30)
         While Not finestra.Enabled And Now < fine
             finestra.Invalidate()
@@ -116,7 +116,7 @@ Public Class ScannerTest
     Public Sub UnaScansioneAnnullataRimetteIlDocumentoEQuellaDopoSiAccoda()
         If Not InProcesso() Then Exit Sub
         Dim finestra As zalmeVik.winScan = ApriNuovoDocumento()
-        Premi(finestra, "btnAcqusisci", CreaPdf("a", "A1", "A2"))
+        Premi(finestra, "btnAcquisisci", CreaPdf("a", "A1", "A2"))
         Scansiona(finestra, finestra.optAccoda)
         Assert.NotEqual("", finestra.pdfViewer.PdfFileName)
         Assert.Equal({"A1", "A2"}, Pagine(Cartella & "/TEMPIMG.PDF"))
@@ -129,7 +129,7 @@ Public Class ScannerTest
         Assert.Equal({"A1"}, PagineMemorizzate("Casa", 1))
         Directory.Delete(Cartella & "/scanner", True)
         finestra.optNuovo.Checked = True
-        Premi(finestra, "btnAcqusisci", DialogResult.Yes)
+        Premi(finestra, "btnAcquisisci", DialogResult.Yes)
         Assert.True(finestra.Enabled)
         Assert.Equal("", finestra.pdfViewer.PdfFileName)
     End Sub
