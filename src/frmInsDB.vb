@@ -4,7 +4,7 @@ Public Class frmInsDB
     ''' These characters are rejected because the name becomes part of a file path,
     ''' StartupPath\DB\&lt;name&gt;.dod.
     ''' </summary>
-    Dim strCaratteriNonConsentiti() As String = {"*", "/", "\", ":", Chr(34), "<", ">", "|", "?"}
+    Dim strCaratteriNonConsentiti() As String = {"*", "/", "\", ":", ControlChars.Quote, "<", ">", "|", "?"}
 #End Region
 
 #Region "Funzioni private"
@@ -102,9 +102,9 @@ Public Class frmInsDB
             objCat = Nothing
             creaDB = True
         Catch ex As Exception
-            MsgBox("Errore in fase di creazione del DB!" & Chr(13) & Chr(10) _
+            MsgBox("Errore in fase di creazione del DB!" & vbCrLf _
             & "Descrizione Errore " & ex.Message.ToString _
-            & Chr(13) & Chr(10) & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            & vbCrLf & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             If Not IsNothing(objCat.ActiveConnection) Then objCat.ActiveConnection.close()
         End Try
     End Function

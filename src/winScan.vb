@@ -110,12 +110,12 @@ Public Class winScan
         ' and page 5 writes 1-4. A one-page document would give the range 2-1, so
         ' btnEliminaPagina_Click handles that case itself.
         If intNPagina = 1 Then
-            writer.Write("""" & strFileNameOrig & """ 2-" & intTotPagine & Chr(10))
+            writer.Write("""" & strFileNameOrig & """ 2-" & intTotPagine & vbLf)
         ElseIf intNPagina <> intTotPagine Then
-            writer.Write("""" & strFileNameOrig & """ 1-" & intNPagina - 1 & Chr(10))
-            writer.Write("""" & strFileNameOrig & """ " & intNPagina + 1 & "-" & intTotPagine & Chr(10))
+            writer.Write("""" & strFileNameOrig & """ 1-" & intNPagina - 1 & vbLf)
+            writer.Write("""" & strFileNameOrig & """ " & intNPagina + 1 & "-" & intTotPagine & vbLf)
         Else
-            writer.Write("""" & strFileNameOrig & """ 1-" & intNPagina - 1 & Chr(10))
+            writer.Write("""" & strFileNameOrig & """ 1-" & intNPagina - 1 & vbLf)
         End If
 
         writer.Close()
@@ -167,12 +167,12 @@ Public Class winScan
 
         ' Page 1 needs its own branch, since the general form would write the empty range 1-0.
         If intNPagina = 1 Then
-            writer.Write("""" & strFileNameToAdd & """ " & "*" & Chr(10))
-            writer.Write("""" & strFileNameOrig & """ " & "*" & Chr(10))
+            writer.Write("""" & strFileNameToAdd & """ " & "*" & vbLf)
+            writer.Write("""" & strFileNameOrig & """ " & "*" & vbLf)
         Else
-            writer.Write("""" & strFileNameOrig & """ 1-" & intNPagina - 1 & Chr(10))
-            writer.Write("""" & strFileNameToAdd & """ " & "*" & Chr(10))
-            writer.Write("""" & strFileNameOrig & """ " & intNPagina & "-" & intNPagine & Chr(10))
+            writer.Write("""" & strFileNameOrig & """ 1-" & intNPagina - 1 & vbLf)
+            writer.Write("""" & strFileNameToAdd & """ " & "*" & vbLf)
+            writer.Write("""" & strFileNameOrig & """ " & intNPagina & "-" & intNPagine & vbLf)
         End If
 
         writer.Close()
@@ -213,8 +213,8 @@ Public Class winScan
 
         writer = System.IO.File.CreateText(Application.StartupPath & "\listaPDF.lst")
 
-        writer.Write("""" & strFileNameOrig & """ " & "*" & Chr(10))
-        writer.Write("""" & strFileNameToAdd & """ " & "*" & Chr(10))
+        writer.Write("""" & strFileNameOrig & """ " & "*" & vbLf)
+        writer.Write("""" & strFileNameToAdd & """ " & "*" & vbLf)
 
         writer.Close()
 
@@ -700,7 +700,7 @@ Public Class winScan
         Dim objReader As FileStream
         Dim ocbCommand As OleDb.OleDbCommandBuilder
         Dim objConn As OleDbConnection
-        Dim risposta As Integer
+        Dim risposta As MsgBoxResult
 
         Dim objDS As DataSet
         Dim byt() As Byte
@@ -712,8 +712,7 @@ Public Class winScan
 
         If bolModificata = True Then
             risposta = MsgBox("Attenzione, l'immagine è stata modificata. Vuoi salvare la modifica?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Application.ProductName)
-            ' MsgBox returns 6 for Yes.
-            If risposta = 6 Then
+            If risposta = MsgBoxResult.Yes Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
@@ -721,7 +720,7 @@ Public Class winScan
         End If
 
 
-        If Not pdfViewer.PdfFileName = "" And risposta = 6 Then
+        If Not pdfViewer.PdfFileName = "" And risposta = MsgBoxResult.Yes Then
             Try
                 Me.Cursor = Cursors.WaitCursor
                 nodoGriglia = frmCalveTix.albero.SelectedNode
@@ -785,7 +784,7 @@ Public Class winScan
         Dim objReader As FileStream
         Dim ocbCommand As OleDb.OleDbCommandBuilder
         Dim objConn As OleDbConnection
-        Dim risposta As Integer
+        Dim risposta As MsgBoxResult
 
         Dim objDS As DataSet
         Dim byt() As Byte
@@ -797,7 +796,7 @@ Public Class winScan
 
         If bolModificata = True Then
             risposta = MsgBox("Attenzione, l'immagine è stata modificata. Vuoi salvare la modifica?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Application.ProductName)
-            If risposta = 6 Then
+            If risposta = MsgBoxResult.Yes Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
@@ -805,7 +804,7 @@ Public Class winScan
         End If
 
 
-        If Not pdfViewer.PdfFileName = "" And risposta = 6 Then
+        If Not pdfViewer.PdfFileName = "" And risposta = MsgBoxResult.Yes Then
             Try
                 Me.Cursor = Cursors.WaitCursor
                 nodoGriglia = frmCalveTix.albero.SelectedNode
@@ -913,7 +912,7 @@ Public Class winScan
     Private Sub btnAcquisisci_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAcquisisci.Click
         Dim objConn As OleDbConnection
         Dim objComn As OleDbCommand
-        Dim risposta As Integer
+        Dim risposta As MsgBoxResult
         Dim nodoGriglia As TreeNode = New TreeNode
         Dim nodoPadreGriglia As TreeNode = New TreeNode
 
@@ -923,17 +922,17 @@ Public Class winScan
         nodoPadreGriglia = nodoGriglia.Parent
         If bolModificata = True Then
             risposta = MsgBox("Attenzione, l'immagine è stata modificata. Vuoi salvare la modifica?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Application.ProductName)
-            If risposta = 6 Then
+            If risposta = MsgBoxResult.Yes Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
             bolModificata = False
         End If
         ' With Nuovo and a Yes, the stored rows are deleted right here, before the file dialog or
-        ' the scan. MsgBox returns 7 for No, which leaves everything as it was.
+        ' the scan. A No leaves everything as it was.
         If optNuovo.Checked = True And Not pdfViewer.PdfFileName = "" Then
             risposta = MsgBox("Attenzione si è scelto di acquisire un 'Nuovo' documento e quindi verrà perso il documento corrente. Vuoi continuare?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Application.ProductName)
-            If risposta = 7 Then
+            If risposta = MsgBoxResult.No Then
                 Exit Sub
             Else
                 pdfViewer.CloseFile()
@@ -1388,7 +1387,7 @@ Public Class winScan
     Private Sub btnEliminaPagina_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEliminaPagina.Click
         Dim objConn As OleDbConnection
         Dim objComn As OleDbCommand
-        Dim risposta As Integer
+        Dim risposta As MsgBoxResult
         Dim intPagina As Integer
         Dim intPagine As Integer
         Dim nodoGriglia As TreeNode = New TreeNode
@@ -1405,7 +1404,7 @@ Public Class winScan
         End If
 
         risposta = MsgBox("Confermi l'elinamzione della pagina N° " & pdfViewer.CurrentPage & " dal documento?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Application.ProductName)
-        If risposta = 6 Then
+        If risposta = MsgBoxResult.Yes Then
             Me.Cursor = Cursors.WaitCursor
             System.Windows.Forms.Application.DoEvents()
             ' The page shown and the page count are read while the file is still open.
