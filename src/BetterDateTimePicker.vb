@@ -33,7 +33,7 @@ Public Class BetterDateTimePicker
             bAllowNull = Value
             ' IIf evaluates both branches, so today's date is always formatted even when the text
             ' ends up empty.
-            txtDate.Text = IIf(bAllowNull, "", getDTPFormatedValue(CStr(Date.Today.Date)))
+            txtDate.Text = IIf(bAllowNull, "", getDTPFormatedValue(CStr(Date.Today)))
             If bAllowNull Then
                 Me.Value = Convert.DBNull
             End If
@@ -118,8 +118,8 @@ Public Class BetterDateTimePicker
             ' throws on it, and the stored value falls back to DBNull with an empty text box.
             Try
                 objValue = Value.ToString
-                dtpDate.Value = CDate(objValue.ToString)
-                txtDate.Text = getDTPFormatedValue(objValue.ToString)
+                dtpDate.Value = CDate(objValue)
+                txtDate.Text = getDTPFormatedValue(objValue)
             Catch mierr As Exception
                 objValue = Convert.DBNull
                 txtDate.Text = ""
@@ -157,15 +157,15 @@ Public Class BetterDateTimePicker
     ''' </summary>
     Private Function getDTPFormatedValue(ByVal val As String) As String
         getDTPFormatedValue = ""
-        If val.ToString.Length = 10 Then
-            getDTPFormatedValue = val.ToString
-        ElseIf val.ToString.Length < 9 Then
-            getDTPFormatedValue = val.ToString.Insert(0, "0").Insert(3, "0")
-        ElseIf val.ToString.Length < 10 Then
-            If val.ToString.Split("/"c)(0).Length = 1 Then
-                getDTPFormatedValue = val.ToString.Insert(0, "0")
-            ElseIf val.ToString.Split("/"c)(1).Length = 1 Then
-                getDTPFormatedValue = val.ToString.Insert(3, "0")
+        If val.Length = 10 Then
+            getDTPFormatedValue = val
+        ElseIf val.Length < 9 Then
+            getDTPFormatedValue = val.Insert(0, "0").Insert(3, "0")
+        ElseIf val.Length < 10 Then
+            If val.Split("/"c)(0).Length = 1 Then
+                getDTPFormatedValue = val.Insert(0, "0")
+            ElseIf val.Split("/"c)(1).Length = 1 Then
+                getDTPFormatedValue = val.Insert(3, "0")
             End If
         End If
 

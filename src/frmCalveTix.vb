@@ -193,7 +193,7 @@ Public Class frmCalveTix
         Try
             If IO.File.Exists(Application.StartupPath & "\DB\" & strDB & ".dod") Then IO.File.Delete(Application.StartupPath & "\DB\" & strDB & ".dod")
         Catch er As Exception
-            MsgBox("Errore in fase di cancellazione del DB!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox("Errore in fase di cancellazione del DB!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 
@@ -257,7 +257,7 @@ Public Class frmCalveTix
             myConn.Close()
             myConn.Dispose()
         Catch er As Exception
-            MsgBox("Errore in fase di refresh della griglia!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox("Errore in fase di refresh della griglia!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 
@@ -278,7 +278,7 @@ Public Class frmCalveTix
             Try
                 IO.Directory.CreateDirectory(Application.StartupPath & "\DB")
             Catch er As Exception
-                MsgBox("Errore in fase di creazione della directory DB!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di creazione della directory DB!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
         End If
         'carica il nodo principale ...
@@ -381,7 +381,7 @@ Public Class frmCalveTix
                     MsgBox("Impossibile eliminare il Database!" & vbNewLine & "Esso possiede delle cartelle.", MsgBoxStyle.Information, Application.ProductName)
                     Exit Sub
                 Else
-                    Dim msgRes As Integer = MsgBox("Confermi l'eliminazione del Database?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
+                    Dim msgRes As Integer = MsgBox("Confermi l'eliminazione del Database?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Application.ProductName)
                     If msgRes = MsgBoxResult.Yes Then
                         Me.Cursor = Cursors.WaitCursor
                         strNomeNodo = tnc.Text
@@ -478,7 +478,7 @@ Public Class frmCalveTix
         End If
         strTipoNodo = tnNodoSel.Tag.ToString.Substring(0, 1)
         If strTipoNodo = "C" Then
-            intMsgRes = MsgBox("Confermi l'eliminazione della Cartella '" & tnNodoSel.Text & "'?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
+            intMsgRes = MsgBox("Confermi l'eliminazione della Cartella '" & tnNodoSel.Text & "'?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Application.ProductName)
             If intMsgRes = vbYes Then
                 Try
                     Me.Cursor = Cursors.WaitCursor
@@ -514,7 +514,7 @@ Public Class frmCalveTix
                     connDB = Nothing
                     Me.Cursor = Cursors.Default
                 Catch er As Exception
-                    MsgBox("Errore in fase di eliminazione della cartella dal DB!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                    MsgBox("Errore in fase di eliminazione della cartella dal DB!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
                 End Try
             End If
         ElseIf strTipoNodo = "D" Or strTipoNodo = "R" Then
@@ -602,7 +602,7 @@ Public Class frmCalveTix
                 Me.Cursor = Cursors.Default
             End If
         Catch er As Exception
-            MsgBox("Errore in fase di caricamento dell'immagine del documento!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox("Errore in fase di caricamento dell'immagine del documento!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 
@@ -619,7 +619,7 @@ Public Class frmCalveTix
             MsgBox("Selezionare un riga-Documento dalla griglia per eliminarla!", MsgBoxStyle.Information, Application.ProductName)
             Exit Sub
         End If
-        intMsgRes = MsgBox("Sei sicuro di voler elimare permanentemente il Documento selezionato?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
+        intMsgRes = MsgBox("Sei sicuro di voler elimare permanentemente il Documento selezionato?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Application.ProductName)
         If intMsgRes = MsgBoxResult.Yes Then
             Try
                 Me.Cursor = Cursors.WaitCursor
@@ -651,7 +651,7 @@ Public Class frmCalveTix
                 End If
                 Me.Cursor = Cursors.Default
             Catch er As Exception
-                MsgBox("Errore in fase di eliminazione del documento dalla cartella!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di eliminazione del documento dalla cartella!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
         End If
     End Sub
@@ -746,7 +746,7 @@ Public Class frmCalveTix
     Private Sub btnRipara_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRipara.Click
         Dim intMsgRes As Integer
         intMsgRes = MsgBox("L'operazione di riparazione e compattazione dei database potrebbe richiedere del tempo." & vbNewLine & _
-                           "Vuoi continuare?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
+                           "Vuoi continuare?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Application.ProductName)
         If intMsgRes = vbYes Then
             Me.Cursor = Cursors.WaitCursor
             Dim fRipara As New frmRipara
@@ -857,7 +857,7 @@ Public Class frmCalveTix
             Dim tnDest As TreeNode = theTree.GetNodeAt(theTree.PointToClient(New Point(e.X, e.Y)))
             Dim tnDestPadre As TreeNode = tnDest.Parent
             Dim intMsgRes As Integer
-            intMsgRes = MsgBox("Confermi lo spostamento in " & tnDestPadre.Text & " ==> " & tnDest.Text & " ?", CType(MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MsgBoxStyle), Application.ProductName)
+            intMsgRes = MsgBox("Confermi lo spostamento in " & tnDestPadre.Text & " ==> " & tnDest.Text & " ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Application.ProductName)
             ' un pò complesso il discorso del drag&drop ...
             ' bisogna vedere in che modo potrebbe conveniente permetterlo all'utente e in che modo è più
             ' semplice per l'utente.

@@ -85,7 +85,7 @@ Public Class frmInsCartella
             Me.Close()
         Catch ex As Exception
             MsgBox("Errore in fase di inserimento della cartella nel DB!" & vbCrLf & _
-            "Descrizione Errore " & ex.Message.ToString & vbCrLf & _
+            "Descrizione Errore " & ex.Message & vbCrLf & _
             "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             objConnection.Close()
         End Try

@@ -103,7 +103,7 @@ Public Class frmInsDB
             creaDB = True
         Catch ex As Exception
             MsgBox("Errore in fase di creazione del DB!" & vbCrLf _
-            & "Descrizione Errore " & ex.Message.ToString _
+            & "Descrizione Errore " & ex.Message _
             & vbCrLf & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             If Not IsNothing(objCat.ActiveConnection) Then objCat.ActiveConnection.close()
         End Try

@@ -76,7 +76,7 @@ Public Class frmInsDocumento
             rDB.Close()
             connDB.Close()
         Catch er As Exception
-            MsgBox("Errore in fase di lettura del documento dal DB!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox("Errore in fase di lettura del documento dal DB!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 
@@ -123,7 +123,7 @@ Public Class frmInsDocumento
             Me.Close()
         Catch er As Exception
             Me.Cursor = Cursors.Default
-            MsgBox("Errore in fase di salvataggio del documento nel DB!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox("Errore in fase di salvataggio del documento nel DB!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
         End Try
     End Sub
 End Class

@@ -63,7 +63,7 @@ Public Class frmLoadCalveTix
                 rDB.Close()
                 connDB.Close()
             Catch er As Exception
-                MsgBox("Errore in fase di caricamento del Database " & nodoDB.Text & "!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di caricamento del Database " & nodoDB.Text & "!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
             nodoRadice.Nodes.Add(nodoDB)
         Next

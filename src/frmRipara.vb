@@ -33,7 +33,7 @@ Public Class frmRipara
                 IO.File.Delete(strFile)
                 IO.File.Move(strTemp, strFile)
             Catch er As Exception
-                MsgBox("Errore in fase di riparazione del Database " & IO.Path.GetFileNameWithoutExtension(strFile) & "!" & vbNewLine & "Descrizione Errore " & er.Message.ToString & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di riparazione del Database " & IO.Path.GetFileNameWithoutExtension(strFile) & "!" & vbNewLine & "Descrizione Errore " & er.Message & vbNewLine & "Contattare via e-mail l'indirizzo bug@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
         Next
         Me.Cursor = Cursors.Default

@@ -110,7 +110,7 @@ Public Class scanToImage
         If numels = 0 And bmi.biBitCount <= 8 Then
             ' With biClrUsed zero, a bitmap of 8 bits or less has a full table, e.g. 256 entries
             ' for 8 bits.
-            numels = Int((2 ^ bmi.biBitCount))
+            numels = Int(2 ^ bmi.biBitCount)
         End If
 
         ' find pointer to Pixel data!

@@ -355,12 +355,12 @@ Public Class winScan
         bmi = New BITMAPINFOHEADER()
         Marshal.PtrToStructure(bmpptr, bmi)
 
-        bmprect.X = CInt(If(bmprect.Y = 0, True, False))
+        bmprect.X = CInt(bmprect.Y = 0)
         bmprect.Width = bmi.biWidth
         bmprect.Height = bmi.biHeight
 
         ' There can be a situation where this value is unitialized when the image comes from a scanning device.
-        If bmi.biSizeImage = CInt(0) Then
+        If bmi.biSizeImage = 0 Then
             ' Each pixel row is padded to a multiple of 32 bits. Example: width 101 at 24 bpp is
             ' 2424 bits, rounded up to 2432, which is 304 bytes per row; width 100 gives exactly
             ' 300.
@@ -373,7 +373,7 @@ Public Class winScan
         ' A zero biClrUsed means the full table for 8 bpp or less, with 2^biBitCount entries: 256
         ' at 8 bpp, 2 at 1 bpp. Above 8 bpp no table is counted.
         If colorNum = 0 And bmi.biBitCount <= 8 Then
-            colorNum = CInt(Int(1 * (2 ^ bmi.biBitCount)))
+            colorNum = CInt(2 ^ bmi.biBitCount)
         End If
 
         ' Example: 8 bpp with a 40-byte header puts the pixel data at bmpptr + 256*4 + 40, which
@@ -469,7 +469,7 @@ Public Class winScan
                 cnn.Dispose()
 
             Catch excp As Exception
-                MsgBox("Errore in fase di caricamento dell'immagine dal DB!" & vbCrLf & "Descrizione Errore " & excp.Message.ToString & vbCrLf & "Contattare via e-mail l'indirizzo supporto@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di caricamento dell'immagine dal DB!" & vbCrLf & "Descrizione Errore " & excp.Message & vbCrLf & "Contattare via e-mail l'indirizzo supporto@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
         End If
         Me.Cursor = Cursors.Default
@@ -769,7 +769,7 @@ Public Class winScan
                 Me.Cursor = Cursors.Default
 
             Catch excp As Exception
-                MsgBox("Errore in fase di salvataggio dell'immagine su DB!" & vbCrLf & "Descrizione Errore " & excp.Message.ToString & vbCrLf & "Contattare via e-mail l'indirizzo supporto@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di salvataggio dell'immagine su DB!" & vbCrLf & "Descrizione Errore " & excp.Message & vbCrLf & "Contattare via e-mail l'indirizzo supporto@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
         Else
             ' Either way the viewer file is closed before the window goes.
@@ -853,7 +853,7 @@ Public Class winScan
                 Me.Cursor = Cursors.Default
 
             Catch excp As Exception
-                MsgBox("Errore in fase di salvataggio dell'immagine su DB!" & vbCrLf & "Descrizione Errore " & excp.Message.ToString & vbCrLf & "Contattare via e-mail l'indirizzo supporto@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
+                MsgBox("Errore in fase di salvataggio dell'immagine su DB!" & vbCrLf & "Descrizione Errore " & excp.Message & vbCrLf & "Contattare via e-mail l'indirizzo supporto@assistenza.example descrivendo l'errore.", MsgBoxStyle.Critical, Application.ProductName)
             End Try
         Else
             Me.Cursor = Cursors.WaitCursor
@@ -1143,7 +1143,7 @@ Public Class winScan
             fvFile.Dispose()
 
 
-            For counter1 As Integer = 0 To CInt(objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)) - 1
+            For counter1 As Integer = 0 To objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page) - 1
                 If Not counter1 = intNPagina Then
 
                     objImage.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter1)
@@ -1197,7 +1197,7 @@ Public Class winScan
             End Try
             fvFile.Dispose()
 
-            intNumPagine = (objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page))
+            intNumPagine = objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)
             objImage.Dispose()
         End If
         Return intNumPagine
@@ -1265,7 +1265,7 @@ Public Class winScan
             End Try
             fvFile.Dispose()
 
-            For counter1 As Integer = 0 To CInt(objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)) - 1
+            For counter1 As Integer = 0 To objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page) - 1
                 If counter1 = intNPagina Then
                     ' Inserisco il nuovo file
                     ' apro il file
@@ -1284,7 +1284,7 @@ Public Class winScan
                     End Try
                     fvFile2.Dispose()
 
-                    For counter2 As Integer = 0 To CInt(objImage2.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)) - 1
+                    For counter2 As Integer = 0 To objImage2.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page) - 1
                         objImage2.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter2)
 
                         objImage3 = objImage2
@@ -1336,7 +1336,7 @@ Public Class winScan
             End Try
             fvFile2.Dispose()
 
-            For counter1 As Integer = 0 To CInt(objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)) - 1
+            For counter1 As Integer = 0 To objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page) - 1
                 objImage.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter1)
 
                 objImage3 = objImage
