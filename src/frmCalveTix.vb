@@ -409,8 +409,8 @@ Public Class frmCalveTix
     ''' Only a folder fills the grid; the other kinds empty it.
     ''' </summary>
     Private Sub albero_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles albero.AfterSelect
-        Dim nodoSel As New TreeNode
-        Dim nodoPadre As New TreeNode
+        Dim nodoSel As TreeNode
+        Dim nodoPadre As TreeNode
         Dim strSQL As String = ""
         Dim strIDCartella As String = ""
         nodoSel = Me.albero.SelectedNode
@@ -463,7 +463,6 @@ Public Class frmCalveTix
 
     Private Sub btnTogCartella_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTogCartella.Click
         Dim tnNodoSel As TreeNode = Me.albero.SelectedNode
-        Dim fInsCartella As New frmInsCartella
         Dim cmdDB As OleDbCommand
         Dim connDB As New OleDbConnection
         Dim rDB As OleDbDataReader
@@ -582,8 +581,8 @@ Public Class frmCalveTix
 
     Private Sub griglia_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles griglia.CellContentClick
         Dim rigaGriglia As DataGridViewRow
-        Dim nodoSel As New TreeNode
-        Dim pNodo As New TreeNode
+        Dim nodoSel As TreeNode
+        Dim pNodo As TreeNode
         If e.RowIndex < 0 Then Exit Sub
         rigaGriglia = griglia.Rows(e.RowIndex)
         Try
@@ -611,8 +610,8 @@ Public Class frmCalveTix
         Dim connDB As New OleDbConnection
         Dim intMsgRes As Integer
         Dim strSQLDel As String = ""
-        Dim tnNodoPadre As New TreeNode
-        Dim tnNodoSel As New TreeNode
+        Dim tnNodoPadre As TreeNode
+        Dim tnNodoSel As TreeNode
         Dim strIDCartella As String
         Dim strSQL As String
         If Me.griglia.SelectedRows.Count = 0 Then
@@ -659,8 +658,8 @@ Public Class frmCalveTix
     Private Sub btnModDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnModDoc.Click
         Dim strSQL As String
         Dim frmInsDoc As frmInsDocumento
-        Dim tnNodoPadre As New TreeNode
-        Dim tnNodoSel As New TreeNode
+        Dim tnNodoPadre As TreeNode
+        Dim tnNodoSel As TreeNode
         If Me.griglia.SelectedRows.Count = 0 Then
             MsgBox("Selezionare un riga-Documento dalla griglia per modificarla!", MsgBoxStyle.Information, Application.ProductName)
             Exit Sub
@@ -672,7 +671,6 @@ Public Class frmCalveTix
         ' The grid is rebuilt after the dialog closes, whether or not anything was saved.
         frmInsDoc.ShowDialog()
         'rinfresca la griglia
-        strSQL = ""
         strSQL = "SELECT Documenti.IDRec, Documenti.DataArrivo, Documenti.DataOriginale, Documenti.ProtocolloOriginale, Documenti.Mittente, Documenti.Oggetto, Documenti.Annotazioni, iif(NOT isnull(Immagini.IDRec),'VISUALIZZA','INSERISCI') AS IDIMMAGINE, Locazione "
         strSQL &= "FROM Documenti LEFT JOIN Immagini ON Documenti.IDRec = Immagini.IDDocumento "
         strSQL &= "WHERE Documenti.IDCartella = " & tnNodoSel.Tag.ToString.Substring(1)
@@ -686,8 +684,8 @@ Public Class frmCalveTix
     Private Sub griglia_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles griglia.DoubleClick
         Dim strSQL As String
         Dim frmInsDoc As frmInsDocumento
-        Dim tnNodoPadre As New TreeNode
-        Dim tnNodoSel As New TreeNode
+        Dim tnNodoPadre As TreeNode
+        Dim tnNodoSel As TreeNode
         ' This is checked before SelectedRows so a double-click on an empty grid shows no message.
         If griglia.Rows.Count = 0 Then Exit Sub
         If Me.griglia.SelectedRows.Count = 0 Then
@@ -700,7 +698,6 @@ Public Class frmCalveTix
         tnNodoPadre = tnNodoSel.Parent
         frmInsDoc.ShowDialog()
         'rinfresca la griglia
-        strSQL = ""
         strSQL = "SELECT Documenti.IDRec, Documenti.DataArrivo, Documenti.DataOriginale, Documenti.ProtocolloOriginale, Documenti.Mittente, Documenti.Oggetto, Documenti.Annotazioni, iif(NOT isnull(Immagini.IDRec),'VISUALIZZA','INSERISCI') AS IDIMMAGINE, Locazione "
         strSQL &= "FROM Documenti LEFT JOIN Immagini ON Documenti.IDRec = Immagini.IDDocumento "
         strSQL &= "WHERE Documenti.IDCartella = " & tnNodoSel.Tag.ToString.Substring(1)
@@ -713,13 +710,10 @@ Public Class frmCalveTix
 
     Private Sub btnRefreshGriglia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefreshGriglia.Click
         Dim tnNodoSel As TreeNode = Me.albero.SelectedNode
-        Dim fInsDoc As New frmInsDocumento("")
         Dim strTipoNodo As String
-        Dim tnNodoPadre As New TreeNode
+        Dim tnNodoPadre As TreeNode
         Dim strIDCartella As String
         Dim strSQL As String
-        strSQL = ""
-        strIDCartella = ""
         If IsNothing(tnNodoSel) Then
             MsgBox("selezionare una Cartella per aggiornare la griglia dei Documenti!", MsgBoxStyle.Information, Application.ProductName)
             Exit Sub

@@ -93,7 +93,6 @@ Public Class winScan
     Private Sub eliminaPdf(ByVal strFileNameOrig As String, ByVal strFileNameDest As String, ByVal intNPagina As Integer, ByVal intTotPagine As Integer)
         Dim writer As StreamWriter
         Dim proc As System.Diagnostics.Process
-        Dim info As System.Diagnostics.ProcessStartInfo
 
 
         ' listaPDF.lst is shared by eliminaPdf, inserisciPdf and accodaPdf and is rewritten from
@@ -132,9 +131,7 @@ Public Class winScan
         ' spaces survive.
         proc = New System.Diagnostics.Process()
         proc.StartInfo.FileName = Application.StartupPath & "\mbtpdfasm.exe"
-        info = proc.StartInfo
-
-        info.Arguments = "-s""" & Application.StartupPath & "\listaPDF.lst"" " & "-d""" & strFileNameDest & """"
+        proc.StartInfo.Arguments = "-s""" & Application.StartupPath & "\listaPDF.lst"" " & "-d""" & strFileNameDest & """"
 
 
         proc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -157,7 +154,6 @@ Public Class winScan
     Private Sub inserisciPdf(ByVal strFileNameOrig As String, ByVal strFileNameToAdd As String, ByVal strFileNameDest As String, ByVal intNPagina As Integer, ByVal intNPagine As Integer)
         Dim writer As StreamWriter
         Dim proc As System.Diagnostics.Process
-        Dim info As System.Diagnostics.ProcessStartInfo
 
         If System.IO.File.Exists(Application.StartupPath & "\listaPDF.lst") Then
             System.IO.File.Delete(Application.StartupPath & "\listaPDF.lst")
@@ -184,9 +180,7 @@ Public Class winScan
 
         proc = New System.Diagnostics.Process()
         proc.StartInfo.FileName = Application.StartupPath & "\mbtpdfasm.exe"
-        info = proc.StartInfo
-
-        info.Arguments = "-s""" & Application.StartupPath & "\listaPDF.lst"" " & "-d""" & strFileNameDest & """"
+        proc.StartInfo.Arguments = "-s""" & Application.StartupPath & "\listaPDF.lst"" " & "-d""" & strFileNameDest & """"
 
 
         proc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -204,7 +198,6 @@ Public Class winScan
     Private Sub accodaPdf(ByVal strFileNameOrig As String, ByVal strFileNameToAdd As String, ByVal strFileNameDest As String)
         Dim writer As StreamWriter
         Dim proc As System.Diagnostics.Process
-        Dim info As System.Diagnostics.ProcessStartInfo
 
 
         If System.IO.File.Exists(Application.StartupPath & "\listaPDF.lst") Then
@@ -225,9 +218,7 @@ Public Class winScan
 
         proc = New System.Diagnostics.Process()
         proc.StartInfo.FileName = Application.StartupPath & "\mbtpdfasm.exe"
-        info = proc.StartInfo
-
-        info.Arguments = "-s""" & Application.StartupPath & "\listaPDF.lst"" " & "-d""" & strFileNameDest & """"
+        proc.StartInfo.Arguments = "-s""" & Application.StartupPath & "\listaPDF.lst"" " & "-d""" & strFileNameDest & """"
 
 
         proc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -254,8 +245,8 @@ Public Class winScan
         Dim byt() As Byte
         Dim dr As DataRow
         Dim strSqlTxt As String
-        Dim nodoGriglia As TreeNode = New TreeNode
-        Dim nodoPadreGriglia As TreeNode = New TreeNode
+        Dim nodoGriglia As TreeNode
+        Dim nodoPadreGriglia As TreeNode
 
         If System.IO.File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
             objConn = New OleDbConnection
@@ -393,8 +384,8 @@ Public Class winScan
     ''' </summary>
     Public Sub avvia(ByVal strIdRecProto As String)
         Dim cnn As New OleDbConnection()
-        Dim nodoGriglia As New TreeNode()
-        Dim nodoPadreGriglia As New TreeNode()
+        Dim nodoGriglia As TreeNode
+        Dim nodoPadreGriglia As TreeNode
 
         tw = New TwainLib.Twain()
         tw.Init(Handle)
@@ -417,10 +408,6 @@ Public Class winScan
 
                 Dim ds As New DataSet
                 Dim imgbyt() As Byte
-                Dim size As Integer
-                Dim startIndex As Long
-                Dim retVal As Long
-                Dim strRecordContent As String
                 Dim odr As OleDbDataReader
 
                 cnn.Open()
@@ -432,8 +419,6 @@ Public Class winScan
                     If System.IO.File.Exists(Application.StartupPath & "\TEMPIMG.PDF") Then
                         System.IO.File.Delete(Application.StartupPath & "\TEMPIMG.PDF")
                     End If
-                    startIndex = 0
-                    strRecordContent = ""
 
 
                     odr = comConn.ExecuteReader(CommandBehavior.SequentialAccess)
@@ -441,12 +426,10 @@ Public Class winScan
 
                     Dim strmFileOptions As FileStream = New FileStream(Application.StartupPath & "\TEMPIMG.PDF", FileMode.OpenOrCreate, FileAccess.Write)
                     wr = New BinaryWriter(strmFileOptions)
-                    startIndex = 0
-                    size = odr(2).ToString.Length
                     ' imgbyt takes its size from the blob already loaded by Fill, so GetBytes can
                     ' fill it in one call.
                     imgbyt = CType(ds.Tables("Immagini").Rows(0).Item(2), Byte())
-                    retVal = odr.GetBytes(2, 0, imgbyt, 0, imgbyt.Length)
+                    odr.GetBytes(2, 0, imgbyt, 0, imgbyt.Length)
                     wr.Write(imgbyt)
                     wr.Flush()
                     wr.Close()
@@ -559,7 +542,6 @@ Public Class winScan
                     Dim s As New scanToImage(hbmp)
                     img = s.ImgToBitmap(hbmp)
                     Me.AutoScroll = True
-                    Dim pagina As Integer = i + 1
                     If i = 0 Then
                         bmOut = CType(img, Bitmap)
                         bmOut.Save(Application.StartupPath & "\TEMPIMG.TIF", ie, ep)
@@ -705,8 +687,8 @@ Public Class winScan
         Dim objDS As DataSet
         Dim byt() As Byte
         Dim dr As DataRow
-        Dim nodoGriglia As TreeNode = New TreeNode
-        Dim nodoPadreGriglia As TreeNode = New TreeNode
+        Dim nodoGriglia As TreeNode
+        Dim nodoPadreGriglia As TreeNode
 
         objConn = New OleDbConnection
 
@@ -789,8 +771,8 @@ Public Class winScan
         Dim objDS As DataSet
         Dim byt() As Byte
         Dim dr As DataRow
-        Dim nodoGriglia As TreeNode = New TreeNode
-        Dim nodoPadreGriglia As TreeNode = New TreeNode
+        Dim nodoGriglia As TreeNode
+        Dim nodoPadreGriglia As TreeNode
 
         objConn = New OleDbConnection
 
@@ -913,8 +895,8 @@ Public Class winScan
         Dim objConn As OleDbConnection
         Dim objComn As OleDbCommand
         Dim risposta As MsgBoxResult
-        Dim nodoGriglia As TreeNode = New TreeNode
-        Dim nodoPadreGriglia As TreeNode = New TreeNode
+        Dim nodoGriglia As TreeNode
+        Dim nodoPadreGriglia As TreeNode
 
         objConn = New OleDbConnection
         objComn = New OleDbCommand
@@ -1105,7 +1087,6 @@ Public Class winScan
     ''' </summary>
     Private Sub eliminaPagina(ByVal strFileNameOrig As String, ByVal strFileNameDest As String, ByVal intNPagina As Integer)
         Dim objImage As System.Drawing.Image
-        Dim objImage2 As System.Drawing.Image
         Dim objFrame As System.Drawing.Bitmap
         Dim codecInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
         Dim encoderParameters As System.Drawing.Imaging.EncoderParameters
@@ -1148,19 +1129,15 @@ Public Class winScan
 
                     objImage.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter1)
 
-                    objImage2 = objImage
-
                     If bolPrimaSalvata Then
-                        objFrame = CType(objImage2, Bitmap)
+                        objFrame = CType(objImage, Bitmap)
                         encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
                         mybitMap.SaveAdd(objFrame, encoderParameters)
                     Else
-                        mybitMap = CType(objImage2, Bitmap)
+                        mybitMap = CType(objImage, Bitmap)
                         mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                         bolPrimaSalvata = True
                     End If
-
-                    objImage2 = Nothing
                 End If
             Next
 
@@ -1233,7 +1210,6 @@ Public Class winScan
     Private Sub riacquisisciImmagine(ByVal strFileNameOrig As String, ByVal strFileNameToAdd As String, ByVal strFileNameDest As String, ByVal intNPagina As Integer)
         Dim objImage As System.Drawing.Image
         Dim objImage2 As System.Drawing.Image
-        Dim objImage3 As System.Drawing.Image
         Dim objFrame As System.Drawing.Bitmap
         Dim codecInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
         Dim encoderParameters As System.Drawing.Imaging.EncoderParameters
@@ -1287,18 +1263,14 @@ Public Class winScan
                     For counter2 As Integer = 0 To objImage2.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page) - 1
                         objImage2.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter2)
 
-                        objImage3 = objImage2
-
                         If intNPagina = 0 And counter2 = 0 Then
-                            mybitMap = CType(objImage3, Bitmap)
+                            mybitMap = CType(objImage2, Bitmap)
                             mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                         Else
-                            objFrame = CType(objImage3, Bitmap)
+                            objFrame = CType(objImage2, Bitmap)
                             encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
                             mybitMap.SaveAdd(objFrame, encoderParameters)
                         End If
-
-                        objImage3 = Nothing
                     Next
                 End If
 
@@ -1306,18 +1278,14 @@ Public Class winScan
                     ' ricopio il file senza la pagina
                     objImage.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter1)
 
-                    objImage3 = objImage
-
                     If counter1 = 0 And Not intNPagina = 0 Then
-                        mybitMap = CType(objImage3, Bitmap)
+                        mybitMap = CType(objImage, Bitmap)
                         mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                     Else
-                        objFrame = CType(objImage3, Bitmap)
+                        objFrame = CType(objImage, Bitmap)
                         encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
                         mybitMap.SaveAdd(objFrame, encoderParameters)
                     End If
-
-                    objImage3 = Nothing
                 End If
             Next
         Else
@@ -1339,18 +1307,14 @@ Public Class winScan
             For counter1 As Integer = 0 To objImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page) - 1
                 objImage.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, counter1)
 
-                objImage3 = objImage
-
                 If counter1 = 0 And Not System.IO.File.Exists(strFileNameOrig) Then
-                    mybitMap = CType(objImage3, Bitmap)
+                    mybitMap = CType(objImage, Bitmap)
                     mybitMap.Save(strFileNameDest, codecInfo, encoderParameters)
                 Else
-                    objFrame = CType(objImage3, Bitmap)
+                    objFrame = CType(objImage, Bitmap)
                     encoderParameters.Param(0) = New EncoderParameter(transParam, Imaging.EncoderValue.FrameDimensionPage)
                     mybitMap.SaveAdd(objFrame, encoderParameters)
                 End If
-
-                objImage3 = Nothing
             Next
         End If
 
@@ -1390,8 +1354,8 @@ Public Class winScan
         Dim risposta As MsgBoxResult
         Dim intPagina As Integer
         Dim intPagine As Integer
-        Dim nodoGriglia As TreeNode = New TreeNode
-        Dim nodoPadreGriglia As TreeNode = New TreeNode
+        Dim nodoGriglia As TreeNode
+        Dim nodoPadreGriglia As TreeNode
 
         objConn = New OleDbConnection
         objComn = New OleDbCommand
