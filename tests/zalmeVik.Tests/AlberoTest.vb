@@ -1,5 +1,5 @@
 ''' <summary>
-''' Databases, folders and documents from the main window, over the Jet stand-in (issue 3).
+''' Databases, folders and documents from the main window, over the Jet stand-in.
 ''' </summary>
 Public Class AlberoTest
     <Fact>

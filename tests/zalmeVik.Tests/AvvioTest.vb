@@ -1,5 +1,5 @@
 ''' <summary>
-''' The program's start (issue 2).
+''' The program's start.
 ''' </summary>
 Public Class AvvioTest
     <Fact>

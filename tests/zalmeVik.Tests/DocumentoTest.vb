@@ -1,5 +1,5 @@
 ''' <summary>
-''' Adding and editing a document with frmInsDocumento and its date pickers (issue 4).
+''' Adding and editing a document with frmInsDocumento and its date pickers.
 ''' </summary>
 Public Class DocumentoTest
     ''' <summary>

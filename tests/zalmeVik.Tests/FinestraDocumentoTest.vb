@@ -1,5 +1,5 @@
 ''' <summary>
-''' The document window with PDF files: viewer, add pages, delete a page, export (issue 6).
+''' The document window with PDF files: viewer, add pages, delete a page, export.
 ''' </summary>
 Public Class FinestraDocumentoTest
     <Fact>

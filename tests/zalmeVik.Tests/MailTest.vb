@@ -1,5 +1,5 @@
 ''' <summary>
-''' Mailing the open document through Simple MAPI and the mail stand-in (issue 8).
+''' Mailing the open document through Simple MAPI and the mail stand-in.
 ''' </summary>
 Public Class MailTest
     ''' <summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Repair and compaction of the databases (issue 5).
+''' Repair and compaction of the databases.
 ''' </summary>
 Public Class RiparaTest
     <Fact>

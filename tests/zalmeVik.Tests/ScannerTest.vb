@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Scanning through TWAIN and the scanner stand-in, and DIBs into images (issue 7).
+''' Scanning through TWAIN and the scanner stand-in, and DIBs into images.
 ''' </summary>
 Public Class ScannerTest
     ''' <summary>
